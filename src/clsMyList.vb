@@ -43,9 +43,9 @@ Public Class clsMyList
             iID = Value
         End Set
     End Property
-    Public Property ItemData(ByVal Id As String) As String
+    Default Public Property Item(ByVal Id As String) As String
         Get
-            ItemData = iIDS
+            Item = iIDS
         End Get
         Set(ByVal Value As String)
             iIDS = Value

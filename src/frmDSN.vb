@@ -106,7 +106,11 @@ Public Class frmDSN
         ' A new empty table makes GetSQlServerName query the network enumerator.
         tableServers = New System.Data.DataTable
 
-        GetSQlServerName()
+        Try
+            GetSQlServerName()
+        Catch ex As Exception
+            Exit Try
+        End Try
 
         If cmbServerName.Items.Count > 0 Then
             cmbServerName.SelectedIndex = 0
@@ -175,6 +179,35 @@ Public Class frmDSN
 ErrQuit:
         btnOk.Enabled = True
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Information)
+    End Sub
+
+    ''' <summary>
+    ''' First-run restore of the working database from the backup of the same name in the program
+    ''' folder, through master with the server, user and password the form holds. Nothing is done
+    ''' when the database is already on the server.
+    ''' </summary>
+    Private Sub btnRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestore.Click
+        Dim csbMaster As New SqlConnectionStringBuilder
+        csbMaster.DataSource = Trim(cmbServerName.Text)
+        csbMaster.InitialCatalog = "master"
+        csbMaster.UserID = Trim(txtUserName.Text)
+        csbMaster.Password = Trim(txtPwd.Text)
+        Try
+            Using cnMaster As New SqlConnection(csbMaster.ConnectionString)
+                cnMaster.Open()
+                Dim cmdRestore As New SqlCommand("SELECT name FROM sys.databases WHERE name = @DatabaseName", cnMaster)
+                cmdRestore.Parameters.AddWithValue("@DatabaseName", strDatabaseName)
+                If cmdRestore.ExecuteScalar() Is Nothing Then
+                    cmdRestore = New SqlCommand("RESTORE DATABASE [" & Replace(strDatabaseName, "]", "]]") & "] FROM DISK = @BackupFile", cnMaster)
+                    cmdRestore.Parameters.AddWithValue("@BackupFile", Application.StartupPath & "\" & strDbBackupName & ".bak")
+                    cmdRestore.CommandTimeout = 5000
+                    cmdRestore.ExecuteNonQuery()
+                    MsgBox("DATABASE HAS BEEN SUCCESSFULLY RESOTORED.", MsgBoxStyle.Information)
+                End If
+            End Using
+        Catch ex As Exception
+            MsgBox(ex.Message.ToUpper(), MsgBoxStyle.Information)
+        End Try
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click

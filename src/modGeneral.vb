@@ -265,7 +265,7 @@ Module modGeneral
 		For i = 0 To cmbName.Items.Count - 1
 			Dim clList As clsMyList
 			clList = cmbName.Items(i)
-			If clList.Text = intPosition Then
+			If clList.Name = intPosition Then
 				cmbName.SelectedIndex = i
 				Return ""
 			End If

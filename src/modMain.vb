@@ -71,4 +71,41 @@ Module modMain
     Public strDBConnectionString As String
     Public strArchiveConnectionString As String
 
+    ''' <summary>
+    ''' Reads Server.ini from the program folder in the order frmDSN writes it (server, database,
+    ''' user, password, then the encrypted login name and password), sets the connection strings
+    ''' and the application login from it, and returns True when the named database opens. A
+    ''' missing or short file, or a server that refuses, returns False.
+    ''' </summary>
+    Public Function ConnectDatbase(ByVal objCaller As Object) As Boolean
+        Dim strFileName As String = Application.StartupPath & "\Server.ini"
+        If Not IO.File.Exists(strFileName) Then Return False
+        Dim strLines() As String = IO.File.ReadAllLines(strFileName)
+        If strLines.Length < 6 Then Return False
+
+        Dim csbServer As New Data.SqlClient.SqlConnectionStringBuilder
+        csbServer.DataSource = strLines(0)
+        csbServer.UserID = strLines(2)
+        csbServer.Password = strLines(3)
+        csbServer.InitialCatalog = strLines(1)
+        strConnectionString = csbServer.ConnectionString
+        csbServer.InitialCatalog = strArchiveDBName
+        strArchiveConnectionString = csbServer.ConnectionString
+        csbServer.InitialCatalog = strRestoreDBName
+        strDBConnectionString = csbServer.ConnectionString
+        csbServer.InitialCatalog = "master"
+        strMasterConnectionString = csbServer.ConnectionString
+        strApplicationUserName = strLines(4)
+        strApplicationPassword = strLines(5)
+
+        Try
+            Using DBConn As New Data.SqlClient.SqlConnection(strConnectionString)
+                DBConn.Open()
+            End Using
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
 End Module

@@ -1,0 +1,134 @@
+Imports System.Reflection
+
+''' <summary>
+''' Runs the program's forms on one UI thread, as the program does, and answers the message boxes
+''' they show: a test clicks a button and gets back the texts of the boxes that came up.
+''' </summary>
+Public Module UiDriver
+    Private ctlUi As Control
+
+    Private Sub Start()
+        If ctlUi IsNot Nothing Then Return
+        Dim evtReady As New ManualResetEvent(False)
+        Dim thrUi As New Thread(Sub()
+                                    ctlUi = New Control()
+                                    ctlUi.CreateControl()
+                                    evtReady.Set()
+                                    Application.Run()
+                                End Sub)
+        thrUi.SetApartmentState(ApartmentState.STA)
+        thrUi.IsBackground = True
+        thrUi.Start()
+        evtReady.WaitOne()
+    End Sub
+
+    Public Sub OnUi(ByVal actAction As Action)
+        Start()
+        ctlUi.Invoke(actAction)
+    End Sub
+
+    Public Function OnUi(Of T)(ByVal fnAction As Func(Of T)) As T
+        Start()
+        Return CType(ctlUi.Invoke(fnAction), T)
+    End Function
+
+    Private Function OpenForms() As Form()
+        Do
+            Try
+                Return Application.OpenForms.Cast(Of Form)().ToArray()
+            Catch ex As InvalidOperationException
+            End Try
+        Loop
+    End Function
+
+    ''' <summary>
+    ''' Waits until a visible form of that class name is open.
+    ''' </summary>
+    Public Function WaitForForm(ByVal strName As String) As Form
+        Dim frmFound As Form = Nothing
+        WaitFor(Function()
+                    frmFound = OpenForms().FirstOrDefault(Function(f) f.GetType().Name = strName AndAlso Not f.IsDisposed AndAlso f.Visible)
+                    Return frmFound IsNot Nothing
+                End Function, "form " & strName)
+        Return frmFound
+    End Function
+
+    Public Sub WaitFor(ByVal fnDone As Func(Of Boolean), ByVal strWhat As String, Optional ByVal intSeconds As Integer = 60)
+        Dim dtLimit As Date = Now.AddSeconds(intSeconds)
+        Do Until fnDone()
+            If Now > dtLimit Then Throw New TimeoutException("Waited in vain for " & strWhat)
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
+    Public Function Control(Of T As Control)(ByVal frmForm As Form, ByVal strName As String) As T
+        Return OnUi(Function() CType(frmForm.Controls.Find(strName, True)(0), T))
+    End Function
+
+    ''' <summary>
+    ''' Clicks the named button on the UI thread and answers each message box that comes up while
+    ''' its handler runs with the next of the answers (OK when they run out).
+    ''' </summary>
+    Public Function Click(ByVal frmForm As Form, ByVal strButton As String, ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim btnButton As Button = Control(Of Button)(frmForm, strButton)
+        Return Run(Sub() btnButton.PerformClick(), strAnswers)
+    End Function
+
+    ''' <summary>
+    ''' Starts the action on the UI thread and answers message boxes until it has returned.
+    ''' </summary>
+    Public Function Run(ByVal actAction As Action, ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim blnDone As Boolean = False
+        Dim exFault As Exception = Nothing
+        Start()
+        ctlUi.BeginInvoke(New Action(Sub()
+                                         Try
+                                             actAction()
+                                         Catch ex As Exception
+                                             exFault = ex
+                                         Finally
+                                             blnDone = True
+                                         End Try
+                                     End Sub))
+        Dim lstSeen As List(Of String) = AnswerUntil(Function() blnDone, strAnswers)
+        If exFault IsNot Nothing Then Throw New Exception("The handler threw", exFault)
+        Return lstSeen
+    End Function
+
+    ''' <summary>
+    ''' Answers message boxes, from any thread, until the condition holds and none is open.
+    ''' </summary>
+    Public Function AnswerUntil(ByVal fnDone As Func(Of Boolean), ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim lstSeen As New List(Of String)
+        Dim dtLimit As Date = Now.AddSeconds(120)
+        Do
+            Dim frmBox As Form = OpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso Not f.IsDisposed)
+            If frmBox IsNot Nothing Then
+                Dim strAnswer As String = If(lstSeen.Count < strAnswers.Length, strAnswers(lstSeen.Count), "OK")
+                lstSeen.Add(CStr(frmBox.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmBox)))
+                frmBox.Invoke(New Action(Sub()
+                                             Dim btnAnswer As Button = frmBox.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = strAnswer)
+                                             btnAnswer.PerformClick()
+                                         End Sub))
+                WaitFor(Function() Not frmBox.Visible OrElse frmBox.IsDisposed, "the message box to close")
+            ElseIf fnDone() Then
+                Exit Do
+            End If
+            If Now > dtLimit Then Throw New TimeoutException("Still running; messages: " & String.Join(" | ", lstSeen))
+            Thread.Sleep(50)
+        Loop
+        Return lstSeen
+    End Function
+
+    ''' <summary>
+    ''' Disposes every form the test opened, without closing them: the login and main windows end
+    ''' the process when they close.
+    ''' </summary>
+    Public Sub DisposeForms()
+        OnUi(Sub()
+                 For Each frmForm As Form In OpenForms()
+                     frmForm.Dispose()
+                 Next
+             End Sub)
+    End Sub
+End Module
