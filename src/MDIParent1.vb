@@ -77,11 +77,14 @@ Public Class MDIParent1
         Me.mnuProjectModule.Cursor = Cursors.Hand
         GetApplicationSetup()
         'Remove the close button
-        Dim hSysMenu As Integer = apiGetSystemMenu(Me.Handle.ToInt32, 0)
+        Try
+            Dim hSysMenu As Integer = apiGetSystemMenu(Me.Handle.ToInt32, 0)
 
-        ' &HF060 is the Close system command and &H0 selects it by command. Removing it also
-        ' disables the title-bar close button, so the process ends only through the Exit items.
-        apiRemoveMenu(hSysMenu, &HF060, &H0)
+            ' &HF060 is the Close system command and &H0 selects it by command. Removing it also
+            ' disables the title-bar close button, so the process ends only through the Exit items.
+            apiRemoveMenu(hSysMenu, &HF060, &H0)
+        Catch ex As Exception
+        End Try
         ' Only user group 1 keeps the maximize and minimize buttons.
         If gblUserGroupId <> 1 Then
             Me.MaximizeBox = False

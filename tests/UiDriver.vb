@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Runs the program's forms on one UI thread, as the program does, and answers the message boxes
 ''' they show: a test clicks a button and gets back the texts of the boxes that came up.
@@ -118,6 +116,56 @@ Public Module UiDriver
             Thread.Sleep(50)
         Loop
         Return lstSeen
+    End Function
+
+    ''' <summary>
+    ''' Calls a handler of the form the way the program's own code calls it, handler(Nothing,
+    ''' Nothing), for a control that is hidden.
+    ''' </summary>
+    Public Function CallHandler(ByVal frmForm As Form, ByVal strHandler As String, ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim miHandler As MethodInfo = frmForm.GetType().GetMethod(strHandler, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+        Return Run(Sub() miHandler.Invoke(frmForm, New Object() {Nothing, Nothing}), strAnswers)
+    End Function
+
+    ''' <summary>
+    ''' Clicks a menu or toolbar item of the form, found by name among its tool strips.
+
+    ''' </summary>
+    Public Function ClickMenu(ByVal frmForm As Form, ByVal strItem As String, ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim tsiItem As ToolStripItem = OnUi(Function() FindItem(frmForm.Controls.OfType(Of ToolStrip)().SelectMany(Function(ts) ts.Items.Cast(Of ToolStripItem)()), strItem))
+        Return Run(Sub() tsiItem.PerformClick(), strAnswers)
+    End Function
+
+    Private Function FindItem(ByVal lstItems As IEnumerable(Of ToolStripItem), ByVal strName As String) As ToolStripItem
+        For Each tsiItem As ToolStripItem In lstItems
+            If tsiItem.Name = strName Then Return tsiItem
+            If TypeOf tsiItem Is ToolStripDropDownItem Then
+                Dim tsiFound As ToolStripItem = FindItem(CType(tsiItem, ToolStripDropDownItem).DropDownItems.Cast(Of ToolStripItem)(), strName)
+                If tsiFound IsNot Nothing Then Return tsiFound
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The program's own start: the main form that My.MyApplication makes.
+    ''' </summary>
+    Public Sub StartProgram()
+        OnUi(Sub() Call New SplashScreen().Show())
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program with the Server.ini in place and logs in with the test's pair.
+    ''' </summary>
+    Public Function LogIn() As Form
+        StartProgram()
+        Dim frmLogin As Form = WaitForForm("LoginForm")
+        OnUi(Sub()
+                 Control(Of TextBox)(frmLogin, "txtLoginName").Text = TestServer.LoginName
+                 Control(Of TextBox)(frmLogin, "txtUserPassword").Text = TestServer.LoginPassword
+             End Sub)
+        Click(frmLogin, "cmdLogin")
+        Return WaitForForm("MDIParent1")
     End Function
 
     ''' <summary>
