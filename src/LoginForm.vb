@@ -90,7 +90,6 @@ Public Class LoginForm
         ' Keeps the panel centred, raised 50 pixels, on every repaint. Example: form 1920x1080 and
         ' panel 400x300 give (760, 340).
         pnlLogin.Location = New Point(CInt(Me.Width / 2 - pnlLogin.Width / 2), CInt(Me.Height / 2 - 50 - pnlLogin.Height / 2))
-        g.Dispose()
         Me.ResumeLayout()
     End Sub
 End Class
