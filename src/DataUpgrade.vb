@@ -59,6 +59,8 @@ Public Class DataUpgrade
             Dim page = doc.AddPage()
             Dim gfx = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
 
+            ' Under Mono PDFsharp cannot read font files through GDI: the resolver gives them.
+            If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New clsFontResolver
             Dim font = New PdfSharp.Drawing.XFont("Verdana", 10, PdfSharp.Drawing.XFontStyle.Regular)
 
             ' The first line sits 40 points from the top, matching the reset on every new page.
@@ -107,9 +109,9 @@ Public Class DataUpgrade
     Private Sub DataUpgrade_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         PopulateComboBox(CmbDepartment, "Exec BranchMaster_Populate", "Select Department")
         PopulateRestoreComboBox(cmbEquipment, "Select * from EquipmentMaster Order by EquipmentName", "Select Equipment")
-        ' ImportUser, ImportEquipments and their helpers run on BackgroundWorker threads. They set
-        ' lblStatus, the progress bars and txtActivityLog directly, and this flag stops the check
-        ' that would otherwise throw on those calls.
+        ' The BackgroundWorkers hand ImportUser and ImportEquipments to the UI thread, where they
+        ' set lblStatus, the progress bars and txtActivityLog; this flag stops the check on calls
+        ' from other threads.
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False ' Allows access from another thread. 
 
     End Sub
@@ -144,9 +146,11 @@ Public Class DataUpgrade
                 End If
             End If
 
-            ' Index 0 counts as no equipment chosen, which leaves the filter as it is.
+            ' Index 0 counts as no equipment chosen, which imports them all.
             If cmbEquipment.SelectedIndex > 0 Then
                 strEquipmentId = Convert.ToString(cmbEquipment.SelectedValue)
+            Else
+                strEquipmentId = ""
             End If
 
             ' The buttons stay disabled until the Finally in ImportEquipments. This stops a second
@@ -1877,11 +1881,12 @@ Public Class DataUpgrade
         Return intReturnId
     End Function
     ''' <summary>
-    ''' Runs on a thread-pool thread. ImportEquipments touches controls directly.
+    ''' ImportEquipments sets the form's controls as it goes, and Mono's WinForms takes no calls
+    ''' from other threads, so the worker hands it to the UI thread.
     ''' </summary>
     Private Sub bgWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker.DoWork
 
-        ImportEquipments()
+        Me.Invoke(New MethodInvoker(AddressOf ImportEquipments))
 
     End Sub
 
@@ -1938,7 +1943,7 @@ Public Class DataUpgrade
     End Sub
 
     Private Sub bgWorker_User_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorker_User.DoWork
-        ImportUser()
+        Me.Invoke(New MethodInvoker(AddressOf ImportUser))
     End Sub
 
     Private Sub bgWorker_User_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bgWorker_User.ProgressChanged

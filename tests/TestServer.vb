@@ -90,6 +90,27 @@ Public Module TestServer
     End Sub
 
     ''' <summary>
+    ''' A backup of an old-version database, made from tests/Data/OldVersion.sql with the
+    ''' stand-in's BACKUP DATABASE.
+    ''' </summary>
+    Public Function OldVersionBackup() As String
+        Dim strBackup As String = Path.Combine(Root, "OldVersion.bak")
+        Execute("master", "CREATE DATABASE [OldVersion]")
+        Execute("OldVersion", File.ReadAllText(Path.Combine(RepositoryFolder, "tests", "Data", "OldVersion.sql")))
+        Execute("master", "BACKUP DATABASE [OldVersion] TO DISK = @File", New SqlParameter("@File", strBackup))
+        Return strBackup
+    End Function
+
+    ''' <summary>
+    ''' The old-version database restored as the Restore Database job leaves it, and a department
+    ''' in the archive.
+    ''' </summary>
+    Public Sub PrepareUpgrade()
+        Execute("master", "RESTORE DATABASE [ICDAS2_1_Restore] FROM DISK = @File", New SqlParameter("@File", OldVersionBackup()))
+        Execute("ICDAS2_1_Archive", "INSERT INTO BranchMaster (BranchName, BusinessUnitId) VALUES ('Stores', 1)")
+    End Sub
+
+    ''' <summary>
     ''' Drops a database once the pooled connections to it have gone.
     ''' </summary>
     Public Sub DropDatabase(ByVal strDatabase As String)

@@ -88,20 +88,31 @@ Public Module UiDriver
                                              blnDone = True
                                          End Try
                                      End Sub))
-        Dim lstSeen As List(Of String) = AnswerUntil(Function() blnDone, strAnswers)
+        Dim lstSeen As List(Of String) = AnswerUntil(Function(l) blnDone, strAnswers)
         If exFault IsNot Nothing Then Throw New Exception("The handler threw", exFault)
         Return lstSeen
     End Function
 
     ''' <summary>
-    ''' Answers message boxes, from any thread, until the condition holds and none is open.
+    ''' Answers message boxes and file dialogs, from any thread, until the condition on the texts
+    ''' seen holds and none is open.
     ''' </summary>
-    Public Function AnswerUntil(ByVal fnDone As Func(Of Boolean), ByVal ParamArray strAnswers() As String) As List(Of String)
+    Public Function AnswerUntil(ByVal fnDone As Func(Of List(Of String), Boolean), ByVal ParamArray strAnswers() As String) As List(Of String)
         Dim lstSeen As New List(Of String)
         Dim dtLimit As Date = Now.AddSeconds(120)
         Do
-            Dim frmBox As Form = OpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso Not f.IsDisposed)
-            If frmBox IsNot Nothing Then
+            Dim frmBox As Form = OpenForms().FirstOrDefault(Function(f) (f.GetType().Name = "MessageBoxForm" OrElse f.GetType().Name = "DialogForm") AndAlso f.Visible AndAlso Not f.IsDisposed)
+            If frmBox IsNot Nothing AndAlso frmBox.GetType().Name = "DialogForm" Then
+                ' A file dialog: the next answer is the file name to give it.
+                Dim objDialog As Object = frmBox.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmBox)
+                Dim strFile As String = strAnswers(lstSeen.Count)
+                lstSeen.Add(CStr(objDialog.GetType().GetProperty("Title").GetValue(objDialog)))
+                frmBox.Invoke(New Action(Sub()
+                                             CType(GetField(objDialog, "fileNameComboBox"), ComboBox).Text = strFile
+                                             CType(GetField(objDialog, "openSaveButton"), Button).PerformClick()
+                                         End Sub))
+                WaitFor(Function() Not frmBox.Visible OrElse frmBox.IsDisposed, "the file dialog to close")
+            ElseIf frmBox IsNot Nothing Then
                 Dim strAnswer As String = If(lstSeen.Count < strAnswers.Length, strAnswers(lstSeen.Count), "OK")
                 lstSeen.Add(CStr(frmBox.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmBox)))
                 frmBox.Invoke(New Action(Sub()
@@ -109,13 +120,21 @@ Public Module UiDriver
                                              btnAnswer.PerformClick()
                                          End Sub))
                 WaitFor(Function() Not frmBox.Visible OrElse frmBox.IsDisposed, "the message box to close")
-            ElseIf fnDone() Then
+            ElseIf fnDone(lstSeen) Then
                 Exit Do
             End If
             If Now > dtLimit Then Throw New TimeoutException("Still running; messages: " & String.Join(" | ", lstSeen))
             Thread.Sleep(50)
         Loop
         Return lstSeen
+    End Function
+
+    Private Function GetField(ByVal objOwner As Object, ByVal strField As String) As Object
+        Dim typOwner As Type = objOwner.GetType()
+        Do Until typOwner.GetField(strField, BindingFlags.NonPublic Or BindingFlags.Instance) IsNot Nothing
+            typOwner = typOwner.BaseType
+        Loop
+        Return typOwner.GetField(strField, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objOwner)
     End Function
 
     ''' <summary>

@@ -162,12 +162,13 @@ Public Module Lexer
         Dim intCase As Integer = 0
         Dim blnSawSet As Boolean = False
         Dim blnSawValues As Boolean = False
+        Dim tokVerb As Token = Nothing
         For i As Integer = 0 To lstTokens.Count - 1
             Dim tok As Token = lstTokens(i)
             If tok.IsSymbol(";") AndAlso intDepth = 0 Then
                 If lstCurrent.Count > 0 Then lstStatements.Add(lstCurrent)
                 lstCurrent = New List(Of Token)
-                intCase = 0 : blnSawSet = False : blnSawValues = False
+                intCase = 0 : blnSawSet = False : blnSawValues = False : tokVerb = Nothing
                 Continue For
             End If
             Dim blnStart As Boolean = False
@@ -182,17 +183,22 @@ Public Module Lexer
                     blnStart = False
                 ElseIf tok.IsWord("ELSE") AndAlso intCase > 0 Then
                     blnStart = False
-                ElseIf tok.IsWord("SELECT") AndAlso (tokPrevious.IsWord("UNION", "ALL", "EXCEPT", "INTERSECT") OrElse (tokFirst.IsWord("INSERT") AndAlso Not blnSawValues)) Then
+                ElseIf tok.IsWord("SELECT") AndAlso (tokPrevious.IsWord("UNION", "ALL", "EXCEPT", "INTERSECT") OrElse (tokVerb.IsWord("INSERT") AndAlso Not blnSawValues)) Then
                     blnStart = False
                 ElseIf tok.IsWord("SET") AndAlso tokFirst.IsWord("UPDATE") AndAlso Not blnSawSet Then
                     blnStart = False
+                ElseIf tokFirst.IsWord("WITH") AndAlso tokVerb Is tokFirst AndAlso tok.IsWord("SELECT", "INSERT", "UPDATE", "DELETE") Then
+                    ' The statement that a common table expression leads into.
+                    blnStart = False
+                    tokVerb = tok
                 End If
             End If
             If blnStart Then
                 lstStatements.Add(lstCurrent)
                 lstCurrent = New List(Of Token)
-                intCase = 0 : blnSawSet = False : blnSawValues = False
+                intCase = 0 : blnSawSet = False : blnSawValues = False : tokVerb = Nothing
             End If
+            If tokVerb Is Nothing Then tokVerb = tok
             If tok.IsSymbol("(") Then intDepth += 1
             If tok.IsSymbol(")") Then intDepth -= 1
             If tok.IsWord("CASE") Then intCase += 1

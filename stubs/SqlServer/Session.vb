@@ -532,7 +532,11 @@ Public Class Session
         Dim strFirst As String = If(tokFirst.Kind = TokenKind.Word AndAlso Not tokFirst.Quoted, tokFirst.Value.ToUpperInvariant(), "")
         Select Case strFirst
             Case "SELECT", "WITH"
-                RunQuery(lstTokens, dicScope, bytDone)
+                If strFirst = "WITH" AndAlso lstTokens.Any(Function(t) t.IsWord("INSERT", "UPDATE", "DELETE")) Then
+                    RunChange(lstTokens, dicScope, bytDone)
+                Else
+                    RunQuery(lstTokens, dicScope, bytDone)
+                End If
             Case "INSERT", "UPDATE", "DELETE"
                 RunChange(lstTokens, dicScope, bytDone)
             Case "TRUNCATE"
@@ -621,7 +625,7 @@ Public Class Session
                 Case "datetime", "date", "smalldatetime", "datetime2" : ctType = ColumnType.DateTime
                 Case "nvarchar", "varchar", "nchar", "char", "ntext", "text", "uniqueidentifier" : ctType = ColumnType.NVarChar
                 Case Else
-                    If lstValues.Count > 0 AndAlso lstValues.All(Function(v) TypeOf v Is Long) Then
+                    If (lstValues.Count > 0 OrElse lstDeclared(k) = "integer") AndAlso lstValues.All(Function(v) TypeOf v Is Long) Then
                         ctType = If(lstValues.All(Function(v) CLng(v) >= Integer.MinValue AndAlso CLng(v) <= Integer.MaxValue), ColumnType.Int4, ColumnType.Int8)
                     ElseIf lstValues.Count > 0 AndAlso lstValues.All(Function(v) TypeOf v Is Long OrElse TypeOf v Is Double) Then
                         ctType = ColumnType.Float

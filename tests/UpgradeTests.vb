@@ -1,0 +1,142 @@
+''' <summary>
+''' Jobs 5 to 7: Upgrade Database, users and equipment from the restored old version into the
+''' archive, and the PDF of its activity log.
+''' </summary>
+Public Class UpgradeTests
+    Implements IDisposable
+
+    Private ReadOnly frmUpgrade As Form
+
+    Public Sub New()
+        TestServer.Start()
+        TestServer.PrepareUpgrade()
+        Environment.CurrentDirectory = AppFolder
+        File.Delete(Path.Combine(AppFolder, "DataLog.txt"))
+        ClickMenu(LogIn(), "MenuUpgradeDB")
+        frmUpgrade = WaitForForm("DataUpgrade")
+    End Sub
+
+    Private Sub Choose(ByVal strDepartment As String, ByVal strPrefix As String, Optional ByVal strEquipment As String = Nothing)
+        OnUi(Sub()
+                 Dim cmbDepartment As ComboBox = Control(Of ComboBox)(frmUpgrade, "CmbDepartment")
+                 cmbDepartment.SelectedIndex = cmbDepartment.FindStringExact(strDepartment)
+                 Control(Of TextBox)(frmUpgrade, "txtDepartmentPrefix").Text = strPrefix
+                 Dim cmbEquipment As ComboBox = Control(Of ComboBox)(frmUpgrade, "cmbEquipment")
+                 cmbEquipment.SelectedIndex = If(strEquipment Is Nothing, 0, cmbEquipment.FindStringExact(strEquipment))
+             End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks an import button and answers until the worker's closing message.
+    ''' </summary>
+    Private Function Import(ByVal strButton As String, ByVal strLast As String, ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim lstMessages As List(Of String) = Click(frmUpgrade, strButton, strAnswers)
+        lstMessages.AddRange(AnswerUntil(Function(l) lstMessages.Concat(l).Any(Function(m) m.StartsWith(strLast)), strAnswers.Skip(lstMessages.Count).ToArray()))
+        WaitFor(Function() OnUi(Function() Control(Of Button)(frmUpgrade, "btnImportUser").Enabled AndAlso Control(Of Button)(frmUpgrade, "cmdClose").Enabled), "the import to end")
+        Return lstMessages
+    End Function
+
+    Private Function Archive(ByVal strSql As String) As List(Of String)
+        Return TestServer.Query("ICDAS2_1_Archive", strSql).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) If(IsDBNull(v), "NULL", v.ToString())))).ToList()
+    End Function
+
+    <Fact>
+    Public Sub UsersLandInTheArchiveWithPrefixedIdsAndTheirAuditTrails()
+        Choose("Stores", "100")
+        Assert.Equal({"User Import Successfull !!"}, Import("btnImportUser", "User Import Successfull"))
+
+        Assert.Equal({"1002|1001|1|D|Operator One|" & clsCryptography.Encrypt("op1") & "|" & clsCryptography.Encrypt("pass1") & "|30|0|True",
+                      "1003|1002|1|D|Supervisor|" & clsCryptography.Encrypt("sup") & "|" & clsCryptography.Encrypt("pass2") & "|60|0|False"},
+                     Archive("SELECT UserId, UserGroupId, BranchId, UserType, UserName, LoginName, UserPassword, PasswordFrequency, UserLockCount, UserStatus FROM UserMaster ORDER BY UserId"))
+        Assert.Equal({"10011|1002|Login", "10012|1002|Logout", "10013|1003|Login"}, Archive("SELECT UserMasterAuditTrailId, UserId, LogEvent FROM UserMasterAuditTrail ORDER BY 1"))
+        Assert.Contains("User: Operator One Created", File.ReadAllText(Path.Combine(AppFolder, "DataLog.txt")))
+    End Sub
+
+    ''' <summary>
+    ''' The users go in one transaction: a user that cannot be written undoes those before it.
+    ''' </summary>
+    <Fact>
+    Public Sub AUserThatFailsUndoesTheWholeUserImport()
+        TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO UserMaster (UserId, BranchId, UserName) VALUES (1003, 1, 'Taken')")
+        Choose("Stores", "100")
+
+        Dim lstMessages As List(Of String) = Import("btnImportUser", "Error on")
+        Assert.Equal("Error onSupervisor", lstMessages.Last())
+        Assert.Equal({"1003|Taken"}, Archive("SELECT UserId, UserName FROM UserMaster"))
+    End Sub
+
+    <Fact>
+    Public Sub EquipmentLandsInTheArchiveWithLogsAuditTrailAlarmsAndSms()
+        Choose("Stores", "100")
+        Import("btnImportUser", "User Import Successfull")
+        Assert.Equal({"Data Import Successfull !!"}, Import("btnImport", "Data Import Successfull"))
+
+        Assert.Equal({"1001|1|Incubator|10.0.0.11|2|5|CI|True|410", "1002|1|Humidity Chamber|10.0.0.12|4|5|HC|True|410"},
+                     Archive("SELECT EquipmentMasterId, BranchId, EquipmentName, EquipmentId, ActiveChannel, EquipmnetLogRate, EquipmentType, EquipmentStatus, Version FROM EquipmentMaster ORDER BY 1"))
+        Assert.Equal(6, Archive("SELECT name FROM sys.objects WHERE name LIKE 'EquipmentMaster%Log%'").Count)
+        Assert.Equal({"1001|CI|1", "1001|CI|2", "1002|HC|1", "1002|HC|2", "1002|HC|3", "1002|HC|4"}, Archive("SELECT EquipmentMasterId, EquipmentType, ParameterNo FROM EquipmentMasterParameter ORDER BY 1, 3"))
+        ' CI: one archive row a log row; HC: the two rows of a reading in one.
+        Assert.Equal({"12/01/2026 10:00:00|36.5|37.0|0.0|35.0|39.0|T|T|37.0|0", "12/01/2026 10:05:00|36.7|37.1|0.0|35.0|39.0|T|T|37.0|0", "12/01/2026 10:10:00|36.7|37.2|0.0|35.0|39.0|T|T|37.0|0"},
+                     Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorLowerValue1, SensorUpperValue2, SensorType1, SensorType2, SensorSetValue1, ReviewedApprovedStatus FROM EquipmentMasterLog_1001 ORDER BY LogDateTime"))
+        Assert.Equal({"12/01/2026 11:00:00|25.0|60.1|25.2|61.4|T|H|25.0|60.0", "12/01/2026 11:05:00|25.2|60.5|25.3|61.5|T|H|25.0|60.0"},
+                     Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorValue4, SensorType1, SensorType2, SensorSetValue1, SensorSetValue2 FROM EquipmentMasterLog_1002 ORDER BY LogDateTime"))
+        Assert.Equal({"10010|1001|Set Value|36|37|Calibration|1002|11/20/2026 12:00:00", "10011|1001|Upper Limit|38|39|Calibration|1002|11/20/2026 12:00:00"},
+                     Archive("SELECT EquipmentMasterAuditTrailId, EquipmentMasterId, Parameter, ParameterOldValue, ParameterNewValue, Comments, UserId, AuditTrailDate FROM EquipmentMasterAuditTrail ORDER BY 1"))
+        Assert.Equal({"1001|12/01/2026 10:20:00|High temperature|1002|12/01/2026 10:25:00|Door closed|0", "1001|12/01/2026 10:40:00|Power failure|NULL|NULL|NULL|0"},
+                     Archive("SELECT EquipmentMasterId, AlarmLogDateTime, AlarmEvent, AckUserId, AckDatetime, AckComments, ReviewedApprovedStatus FROM EquipmentMasterAlarmAuditTrail ORDER BY AlarmLogDateTime"))
+        Assert.Equal({"1001|12/01/2026 10:21:00|5550101|High temperature on Incubator|0"}, Archive("SELECT EquipmentMasterId, SMSDateTime, MobileNo, SMSMessage, SMSStatus FROM SMSLog"))
+        Dim strLog As String = OnUi(Function() Control(Of RichTextBox)(frmUpgrade, "txtActivityLog").Text)
+        Assert.Contains("Equipment master log  3 uploaded", strLog)
+        Assert.Contains("Equipment master log  4 uploaded", File.ReadAllText(Path.Combine(AppFolder, "DataLog.txt")))
+    End Sub
+
+    ''' <summary>
+    ''' One equipment, then all: the one already there is not imported again.
+    ''' </summary>
+    <Fact>
+    Public Sub OneEquipmentThenAllSkipsTheOneAlreadyImported()
+        Choose("Stores", "100", "Incubator")
+        Import("btnImportUser", "User Import Successfull")
+        Assert.Equal({"Data Import Successfull !!"}, Import("btnImport", "Data Import Successfull"))
+        Assert.Equal({"1001"}, Archive("SELECT EquipmentMasterId FROM EquipmentMaster"))
+
+        Choose("Stores", "100")
+        Assert.Equal({"Equipment Already Exist !", "Data Import Successfull !!"}, Import("btnImport", "Data Import Successfull"))
+        Assert.Equal({"1001", "1002"}, Archive("SELECT EquipmentMasterId FROM EquipmentMaster ORDER BY 1"))
+        Assert.Equal(3, Archive("SELECT LogDateTime FROM EquipmentMasterLog_1001").Count)
+    End Sub
+
+    <Fact>
+    Public Sub TheImportsCheckDepartmentAndPrefixAndChoosingADepartmentProposesTheNext()
+        Assert.Equal({"Please Select Department"}, Click(frmUpgrade, "btnImportUser"))
+        Assert.Equal({"Please Select Department"}, Click(frmUpgrade, "btnImport"))
+        Choose("Stores", "")
+        Assert.Equal({"Please Enter  Department Prefix !"}, Click(frmUpgrade, "btnImport"))
+        Choose("Stores", "102")
+        Assert.Equal({"Please Import Respective Users First !"}, Click(frmUpgrade, "btnImport"))
+
+        Choose("Stores", "101")
+        Import("btnImportUser", "User Import Successfull")
+        Assert.Equal({"Select Department Data Already Uploaded!"}, Click(frmUpgrade, "btnImportUser"))
+        CallHandler(frmUpgrade, "CmbDepartment_SelectionChangeCommitted")
+        Assert.Equal("102", OnUi(Function() Control(Of TextBox)(frmUpgrade, "txtDepartmentPrefix").Text))
+    End Sub
+
+    <Fact>
+    Public Sub ExportPdfWritesTheActivityLogLines()
+        Choose("Stores", "100")
+        Import("btnImportUser", "User Import Successfull")
+        Import("btnImport", "Data Import Successfull")
+        Dim strPdf As String = Path.Combine(TestServer.Root, "ActivityLog.pdf")
+        Dim intLines As Integer = OnUi(Function() Control(Of RichTextBox)(frmUpgrade, "txtActivityLog").Lines.Length)
+
+        Click(frmUpgrade, "btnExportPDF", strPdf)
+        Dim pdfDocument As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(strPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        ' 17 lines on the first page, 18 on each after it.
+        Assert.Equal(If(intLines <= 17, 1, 2 + (intLines - 18) \ 18), pdfDocument.PageCount)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DisposeForms()
+    End Sub
+End Class
