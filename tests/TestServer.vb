@@ -126,11 +126,19 @@ Public Module TestServer
         Loop
     End Sub
 
-    Public Function Query(ByVal strDatabase As String, ByVal strSql As String) As DataTable
+    ''' <summary>
+    ''' The rows of an archive query, each as its values joined with |.
+    ''' </summary>
+    Public Function Archive(ByVal strSql As String, ByVal ParamArray sqlParams() As SqlParameter) As List(Of String)
+        Return Query("ICDAS2_1_Archive", strSql, sqlParams).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) If(IsDBNull(v), "NULL", v.ToString())))).ToList()
+    End Function
+
+    Public Function Query(ByVal strDatabase As String, ByVal strSql As String, ByVal ParamArray sqlParams() As SqlParameter) As DataTable
         Using conn As New SqlConnection(ConnectionString(strDatabase))
             conn.Open()
             Dim dtResult As New DataTable
             Using daQuery As New SqlDataAdapter(strSql, conn)
+                daQuery.SelectCommand.Parameters.AddRange(sqlParams)
                 daQuery.Fill(dtResult)
             End Using
             Return dtResult

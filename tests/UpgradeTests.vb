@@ -17,27 +17,11 @@ Public Class UpgradeTests
     End Sub
 
     Private Sub Choose(ByVal strDepartment As String, ByVal strPrefix As String, Optional ByVal strEquipment As String = Nothing)
-        OnUi(Sub()
-                 Dim cmbDepartment As ComboBox = Control(Of ComboBox)(frmUpgrade, "CmbDepartment")
-                 cmbDepartment.SelectedIndex = cmbDepartment.FindStringExact(strDepartment)
-                 Control(Of TextBox)(frmUpgrade, "txtDepartmentPrefix").Text = strPrefix
-                 Dim cmbEquipment As ComboBox = Control(Of ComboBox)(frmUpgrade, "cmbEquipment")
-                 cmbEquipment.SelectedIndex = If(strEquipment Is Nothing, 0, cmbEquipment.FindStringExact(strEquipment))
-             End Sub)
+        UpgradeForm.Choose(frmUpgrade, strDepartment, strPrefix, strEquipment)
     End Sub
 
-    ''' <summary>
-    ''' Clicks an import button and answers until the worker's closing message.
-    ''' </summary>
     Private Function Import(ByVal strButton As String, ByVal strLast As String, ByVal ParamArray strAnswers() As String) As List(Of String)
-        Dim lstMessages As List(Of String) = Click(frmUpgrade, strButton, strAnswers)
-        lstMessages.AddRange(AnswerUntil(Function(l) lstMessages.Concat(l).Any(Function(m) m.StartsWith(strLast)), strAnswers.Skip(lstMessages.Count).ToArray()))
-        WaitFor(Function() OnUi(Function() Control(Of Button)(frmUpgrade, "btnImportUser").Enabled AndAlso Control(Of Button)(frmUpgrade, "cmdClose").Enabled), "the import to end")
-        Return lstMessages
-    End Function
-
-    Private Function Archive(ByVal strSql As String) As List(Of String)
-        Return TestServer.Query("ICDAS2_1_Archive", strSql).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) If(IsDBNull(v), "NULL", v.ToString())))).ToList()
+        Return UpgradeForm.Import(frmUpgrade, strButton, strLast, strAnswers)
     End Function
 
     <Fact>
@@ -140,3 +124,41 @@ Public Class UpgradeTests
         DisposeForms()
     End Sub
 End Class
+
+''' <summary>
+''' Drives the Upgrade Database form: a department and prefix chosen, an import run to its end.
+''' </summary>
+Public Module UpgradeForm
+    Public Sub Choose(ByVal frmUpgrade As Form, ByVal strDepartment As String, ByVal strPrefix As String, Optional ByVal strEquipment As String = Nothing)
+        OnUi(Sub()
+                 Dim cmbDepartment As ComboBox = Control(Of ComboBox)(frmUpgrade, "CmbDepartment")
+                 cmbDepartment.SelectedIndex = cmbDepartment.FindStringExact(strDepartment)
+                 Control(Of TextBox)(frmUpgrade, "txtDepartmentPrefix").Text = strPrefix
+                 Dim cmbEquipment As ComboBox = Control(Of ComboBox)(frmUpgrade, "cmbEquipment")
+                 cmbEquipment.SelectedIndex = If(strEquipment Is Nothing, 0, cmbEquipment.FindStringExact(strEquipment))
+             End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks an import button and answers until the import's closing message.
+    ''' </summary>
+    Public Function Import(ByVal frmUpgrade As Form, ByVal strButton As String, ByVal strLast As String, ByVal ParamArray strAnswers() As String) As List(Of String)
+        Dim lstMessages As List(Of String) = Click(frmUpgrade, strButton, strAnswers)
+        lstMessages.AddRange(AnswerUntil(Function(l) lstMessages.Concat(l).Any(Function(m) m.StartsWith(strLast)), strAnswers.Skip(lstMessages.Count).ToArray()))
+        WaitFor(Function() OnUi(Function() Control(Of Button)(frmUpgrade, "btnImportUser").Enabled AndAlso Control(Of Button)(frmUpgrade, "cmdClose").Enabled), "the import to end")
+        Return lstMessages
+    End Function
+
+    ''' <summary>
+    ''' The users and all equipment of the old version imported for the department Stores with
+    ''' the prefix 100, through the program's Upgrade Database form, which is then closed.
+    ''' </summary>
+    Public Sub ImportDepartment(ByVal frmMain As Form)
+        ClickMenu(frmMain, "MenuUpgradeDB")
+        Dim frmUpgrade As Form = WaitForForm("DataUpgrade")
+        Choose(frmUpgrade, "Stores", "100")
+        Import(frmUpgrade, "btnImportUser", "User Import Successfull")
+        Import(frmUpgrade, "btnImport", "Data Import Successfull")
+        Click(frmUpgrade, "cmdClose")
+    End Sub
+End Module
