@@ -130,7 +130,7 @@ Public Module TestServer
     ''' The rows of an archive query, each as its values joined with |.
     ''' </summary>
     Public Function Archive(ByVal strSql As String, ByVal ParamArray sqlParams() As SqlParameter) As List(Of String)
-        Return Query("ICDAS2_1_Archive", strSql, sqlParams).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) If(IsDBNull(v), "NULL", v.ToString())))).ToList()
+        Return Query("ICDAS2_1_Archive", strSql, sqlParams).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) If(IsDBNull(v), "NULL", If(TypeOf v Is Date, CDate(v).ToString("yyyy-MM-dd HH:mm:ss"), v.ToString()))))).ToList()
     End Function
 
     Public Function Query(ByVal strDatabase As String, ByVal strSql As String, ByVal ParamArray sqlParams() As SqlParameter) As DataTable

@@ -60,15 +60,15 @@ Public Class UpgradeTests
         Assert.Equal(6, Archive("SELECT name FROM sys.objects WHERE name LIKE 'EquipmentMaster%Log%'").Count)
         Assert.Equal({"1001|CI|1", "1001|CI|2", "1002|HC|1", "1002|HC|2", "1002|HC|3", "1002|HC|4"}, Archive("SELECT EquipmentMasterId, EquipmentType, ParameterNo FROM EquipmentMasterParameter ORDER BY 1, 3"))
         ' CI: one archive row a log row; HC: the two rows of a reading in one.
-        Assert.Equal({"12/01/2026 10:00:00|36.5|37.0|0.0|35.0|39.0|T|T|37.0|0", "12/01/2026 10:05:00|36.7|37.1|0.0|35.0|39.0|T|T|37.0|0", "12/01/2026 10:10:00|36.7|37.2|0.0|35.0|39.0|T|T|37.0|0"},
+        Assert.Equal({"2026-12-01 10:00:00|36.5|37.0|0.0|35.0|39.0|T|T|37.0|0", "2026-12-01 10:05:00|36.7|37.1|0.0|35.0|39.0|T|T|37.0|0", "2026-12-01 10:10:00|36.7|37.2|0.0|35.0|39.0|T|T|37.0|0"},
                      Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorLowerValue1, SensorUpperValue2, SensorType1, SensorType2, SensorSetValue1, ReviewedApprovedStatus FROM EquipmentMasterLog_1001 ORDER BY LogDateTime"))
-        Assert.Equal({"12/01/2026 11:00:00|25.0|60.1|25.2|61.4|T|H|25.0|60.0", "12/01/2026 11:05:00|25.2|60.5|25.3|61.5|T|H|25.0|60.0"},
+        Assert.Equal({"2026-12-01 11:00:00|25.0|60.1|25.2|61.4|T|H|25.0|60.0", "2026-12-01 11:05:00|25.2|60.5|25.3|61.5|T|H|25.0|60.0"},
                      Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorValue4, SensorType1, SensorType2, SensorSetValue1, SensorSetValue2 FROM EquipmentMasterLog_1002 ORDER BY LogDateTime"))
-        Assert.Equal({"10010|1001|Set Value|36|37|Calibration|1002|11/20/2026 12:00:00", "10011|1001|Upper Limit|38|39|Calibration|1002|11/20/2026 12:00:00"},
+        Assert.Equal({"10010|1001|Set Value|36|37|Calibration|1002|2026-11-20 12:00:00", "10011|1001|Upper Limit|38|39|Calibration|1002|2026-11-20 12:00:00"},
                      Archive("SELECT EquipmentMasterAuditTrailId, EquipmentMasterId, Parameter, ParameterOldValue, ParameterNewValue, Comments, UserId, AuditTrailDate FROM EquipmentMasterAuditTrail ORDER BY 1"))
-        Assert.Equal({"1001|12/01/2026 10:20:00|High temperature|1002|12/01/2026 10:25:00|Door closed|0", "1001|12/01/2026 10:40:00|Power failure|NULL|NULL|NULL|0"},
+        Assert.Equal({"1001|2026-12-01 10:20:00|High temperature|1002|2026-12-01 10:25:00|Door closed|0", "1001|2026-12-01 10:40:00|Power failure|NULL|NULL|NULL|0"},
                      Archive("SELECT EquipmentMasterId, AlarmLogDateTime, AlarmEvent, AckUserId, AckDatetime, AckComments, ReviewedApprovedStatus FROM EquipmentMasterAlarmAuditTrail ORDER BY AlarmLogDateTime"))
-        Assert.Equal({"1001|12/01/2026 10:21:00|5550101|High temperature on Incubator|0"}, Archive("SELECT EquipmentMasterId, SMSDateTime, MobileNo, SMSMessage, SMSStatus FROM SMSLog"))
+        Assert.Equal({"1001|2026-12-01 10:21:00|5550101|High temperature on Incubator|0"}, Archive("SELECT EquipmentMasterId, SMSDateTime, MobileNo, SMSMessage, SMSStatus FROM SMSLog"))
         Dim strLog As String = OnUi(Function() Control(Of RichTextBox)(frmUpgrade, "txtActivityLog").Text)
         Assert.Contains("Equipment master log  3 uploaded", strLog)
         Assert.Contains("Equipment master log  4 uploaded", File.ReadAllText(Path.Combine(AppFolder, "DataLog.txt")))
