@@ -18,8 +18,6 @@ Public Class Token
     Public Kind As TokenKind
     Public Value As String
     Public Quoted As Boolean
-    Public Start As Integer
-    Public Finish As Integer
 
     Public Sub New(ByVal kind As TokenKind, ByVal value As String, Optional ByVal quoted As Boolean = False)
         Me.Kind = kind
@@ -116,8 +114,6 @@ Public Module Lexer
                 i += strSymbol.Length
                 tok = New Token(TokenKind.Symbol, strSymbol)
             End If
-            tok.Start = intStart
-            tok.Finish = i
             lstTokens.Add(tok)
         End While
         Return lstTokens

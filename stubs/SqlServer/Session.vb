@@ -829,8 +829,6 @@ Public Class Session
             End If
             If lstArg.Count = 1 AndAlso lstArg(0).IsWord("DEFAULT") Then
                 arg.IsDefault = True
-            ElseIf lstArg.Count = 1 AndAlso lstArg(0).Kind = TokenKind.Number Then
-                arg.Value = Evaluate(lstArg, dicScope)
             Else
                 arg.Value = Evaluate(lstArg, dicScope)
             End If
@@ -838,7 +836,6 @@ Public Class Session
         Next
         Dim dicResult As Dictionary(Of String, Object) = ExecuteProcedure(strProcedure, lstArgs)
         For Each arg As ProcArgument In lstArgs.Where(Function(a) a.OutputTo IsNot Nothing)
-            Dim rp = dicResult
             If arg.Name IsNot Nothing AndAlso dicResult.ContainsKey(arg.Name.ToLowerInvariant()) Then dicScope(arg.OutputTo) = dicResult(arg.Name.ToLowerInvariant())
         Next
         tw.WriteDone(bytDone, DoneMore, 0, 0)

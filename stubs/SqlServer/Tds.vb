@@ -56,15 +56,7 @@ Public Class TdsWriter
         bw.Write(b)
     End Sub
 
-    Public Sub WriteUShort(ByVal n As Integer)
-        bw.Write(CUShort(n))
-    End Sub
-
     Public Sub WriteInt(ByVal n As Integer)
-        bw.Write(n)
-    End Sub
-
-    Public Sub WriteLong(ByVal n As Long)
         bw.Write(n)
     End Sub
 
