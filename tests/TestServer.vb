@@ -28,7 +28,7 @@ Public Module TestServer
     End Property
 
     ''' <summary>
-    ''' A fresh server: the one of the test before is stopped and its files are left behind.
+    ''' A fresh server: the one of the test before is stopped and its files deleted.
     ''' </summary>
     Public Sub Start()
         [Stop]()
@@ -56,6 +56,7 @@ Public Module TestServer
         If prcServer IsNot Nothing AndAlso Not prcServer.HasExited Then
             prcServer.Kill()
             prcServer.WaitForExit()
+            Directory.Delete(Root, True)
         End If
         prcServer = Nothing
     End Sub
