@@ -1,7 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Threading
-
 ' Stand-in for SQL Server, which is not to be had here. It listens for TDS (the protocol of
 ' System.Data.SqlClient) on 127.0.0.1 and keeps each database as one SQLite file, <name>.mdf, in
 ' the folder "Microsoft SQL Server" under its root folder. It carries out the T-SQL the program and

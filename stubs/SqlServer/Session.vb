@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.Net.Sockets
-
 ' Part of the SQL Server stand-in: one client connection, from its login to its end, and the
 ' statements it sends.
 

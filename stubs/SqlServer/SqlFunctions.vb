@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ' Part of the SQL Server stand-in: SQL Server's datetime values and built-in functions on SQLite.
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ' Part of the SQL Server stand-in: the tokens of the Tabular Data Stream protocol (MS-TDS) that it
 ' reads and writes.
 
