@@ -531,7 +531,6 @@ Me.mnuExit.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAbove
 '
 Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
 Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-Me.AutoSize = True
 Me.BackColor = System.Drawing.SystemColors.Control
 Me.BackgroundImage = CType(resources.GetObject("$this.BackgroundImage"), System.Drawing.Image)
 Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
