@@ -16,6 +16,19 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
+    ''' The windows the menu opens are children of the main window, drawn in its client area.
+    ''' </summary>
+    <Fact>
+    Public Sub TheUpgradeWindowOpensInsideTheMainWindow()
+        Dim frmMain As Form = LogIn()
+        ClickMenu(frmMain, "MenuUpgradeDB")
+        Dim frmUpgrade As Form = WaitForForm("DataUpgrade")
+        Dim szArea As Drawing.Size = OnUi(Function() frmMain.Controls.OfType(Of MdiClient)().Single().ClientSize)
+        Assert.True(szArea.Width >= 300 AndAlso szArea.Height >= 200, "The main window's client area is " & szArea.ToString())
+        Assert.Same(frmMain, OnUi(Function() frmUpgrade.MdiParent))
+    End Sub
+
+    ''' <summary>
     ''' Yes ends the process, so this test runs the program in a process of its own (ExitDriver).
     ''' </summary>
     <Fact>
