@@ -10,7 +10,6 @@ Public Class RevertTests
     Public Sub New()
         TestServer.Start()
         TestServer.PrepareUpgrade()
-        TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO UserMaster (UserId, BranchId, UserName) VALUES (1001, 1, 'Administrator')")
         Environment.CurrentDirectory = AppFolder
         Dim frmMain As Form = LogIn()
         UpgradeForm.ImportDepartment(frmMain)

@@ -24,15 +24,20 @@ Public Class UpgradeTests
         Return UpgradeForm.Import(frmUpgrade, strButton, strLast, strAnswers)
     End Function
 
+    ''' <summary>
+    ''' On a new archive, which holds only its administrator 1001, the first department chosen is
+    ''' proposed prefix 101.
+    ''' </summary>
     <Fact>
-    Public Sub UsersLandInTheArchiveWithPrefixedIdsAndTheirAuditTrails()
-        Choose("Stores", "100")
+    Public Sub UsersLandInTheArchiveWithTheProposedPrefixAndTheirAuditTrails()
+        Assert.Equal("101", UpgradeForm.ChooseDepartment(frmUpgrade, "Stores"))
         Assert.Equal({"User Import Successfull !!"}, Import("btnImportUser", "User Import Successfull"))
 
-        Assert.Equal({"1002|1001|1|D|Operator One|" & clsCryptography.Encrypt("op1") & "|" & clsCryptography.Encrypt("pass1") & "|30|0|True",
-                      "1003|1002|1|D|Supervisor|" & clsCryptography.Encrypt("sup") & "|" & clsCryptography.Encrypt("pass2") & "|60|0|False"},
+        Assert.Equal({"1001|1001|NULL|NULL|Administrator|NULL|NULL|NULL|NULL|NULL",
+                      "1012|1001|1|D|Operator One|" & clsCryptography.Encrypt("op1") & "|" & clsCryptography.Encrypt("pass1") & "|30|0|True",
+                      "1013|1002|1|D|Supervisor|" & clsCryptography.Encrypt("sup") & "|" & clsCryptography.Encrypt("pass2") & "|60|0|False"},
                      Archive("SELECT UserId, UserGroupId, BranchId, UserType, UserName, LoginName, UserPassword, PasswordFrequency, UserLockCount, UserStatus FROM UserMaster ORDER BY UserId"))
-        Assert.Equal({"10011|1002|Login", "10012|1002|Logout", "10013|1003|Login"}, Archive("SELECT UserMasterAuditTrailId, UserId, LogEvent FROM UserMasterAuditTrail ORDER BY 1"))
+        Assert.Equal({"10111|1012|Login", "10112|1012|Logout", "10113|1013|Login"}, Archive("SELECT UserMasterAuditTrailId, UserId, LogEvent FROM UserMasterAuditTrail ORDER BY 1"))
         Assert.Contains("User: Operator One Created", File.ReadAllText(Path.Combine(AppFolder, "DataLog.txt")))
     End Sub
 
@@ -46,7 +51,7 @@ Public Class UpgradeTests
 
         Dim lstMessages As List(Of String) = Import("btnImportUser", "Error on")
         Assert.Equal("Error onSupervisor", lstMessages.Last())
-        Assert.Equal({"1003|Taken"}, Archive("SELECT UserId, UserName FROM UserMaster"))
+        Assert.Equal({"1001|Administrator", "1003|Taken"}, Archive("SELECT UserId, UserName FROM UserMaster ORDER BY UserId"))
     End Sub
 
     <Fact>
@@ -102,8 +107,7 @@ Public Class UpgradeTests
         Choose("Stores", "101")
         Import("btnImportUser", "User Import Successfull")
         Assert.Equal({"Select Department Data Already Uploaded!"}, Click(frmUpgrade, "btnImportUser"))
-        CallHandler(frmUpgrade, "CmbDepartment_SelectionChangeCommitted")
-        Assert.Equal("102", OnUi(Function() Control(Of TextBox)(frmUpgrade, "txtDepartmentPrefix").Text))
+        Assert.Equal("102", UpgradeForm.ChooseDepartment(frmUpgrade, "Stores"))
     End Sub
 
     <Fact>
@@ -138,6 +142,19 @@ Public Module UpgradeForm
                  cmbEquipment.SelectedIndex = If(strEquipment Is Nothing, 0, cmbEquipment.FindStringExact(strEquipment))
              End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Chooses a department as a click in the list does, the selection and then its
+    ''' SelectionChangeCommitted, and gives back the prefix the form then proposes.
+    ''' </summary>
+    Public Function ChooseDepartment(ByVal frmUpgrade As Form, ByVal strDepartment As String) As String
+        Dim cmbDepartment As ComboBox = Control(Of ComboBox)(frmUpgrade, "CmbDepartment")
+        Run(Sub()
+                cmbDepartment.SelectedIndex = cmbDepartment.FindStringExact(strDepartment)
+                GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cmbDepartment, New Object() {EventArgs.Empty})
+            End Sub)
+        Return OnUi(Function() Control(Of TextBox)(frmUpgrade, "txtDepartmentPrefix").Text)
+    End Function
 
     ''' <summary>
     ''' Clicks an import button and answers until the import's closing message.

@@ -87,6 +87,11 @@ CREATE TABLE UserMaster (
 )
 GO
 
+-- The archive's own administrator. Copy Groups and Departments writes 1001 as the creating user,
+-- and the first department chosen in Upgrade Database is then proposed prefix 101.
+INSERT INTO UserMaster (UserId, UserGroupId, UserName) VALUES (1001, 1001, 'Administrator')
+GO
+
 CREATE TABLE UserMasterAuditTrail (
     UserMasterAuditTrailId bigint PRIMARY KEY,
     UserId bigint NULL,
