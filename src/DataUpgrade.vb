@@ -32,7 +32,7 @@ Public Class DataUpgrade
     ''' <summary>
     ''' The single transaction that UpdateTableQuery, ExecuteInsertCommand, CreateTable and both
     ''' stored-procedure helpers attach to their commands. ImportUser and ImportEquipments each
-    ''' replace it, so the two imports must not overlap.
+    ''' replace it, so both import buttons disable the buttons until their import ends.
     ''' </summary>
     Dim myTrans As SqlTransaction
 
@@ -45,10 +45,8 @@ Public Class DataUpgrade
 
 
 
-            ' The path is relative to the current directory. If DataLog.txt is not there, the
-            ' constructor throws and no PDF is made, although the lines drawn come from
-            ' txtActivityLog.
-            Dim objstreamTextFile As System.IO.TextReader = New System.IO.StreamReader("DataLog.txt") 'Declare a Text Reader
+            ' The lines drawn come from txtActivityLog, which the reader reads too.
+            Dim objstreamTextFile As System.IO.TextReader = New System.IO.StringReader(txtActivityLog.Text) 'Declare a Text Reader
             Dim nCurPos As Integer = 0
             Dim nCurLine As Integer = 1
 
@@ -162,9 +160,9 @@ Public Class DataUpgrade
             bgWorker.RunWorkerAsync()
 
         Catch ex As Exception
-            cmdClose.Enabled = False
-            btnImport.Enabled = False
-            btnImportUser.Enabled = False
+            cmdClose.Enabled = True
+            btnImport.Enabled = True
+            btnImportUser.Enabled = True
             MsgBox(ex.Message.ToString)
         End Try
     End Sub
@@ -207,8 +205,9 @@ Public Class DataUpgrade
         Dim dt As DataTable
         dt = GetDataTableSql("select isnull(Max(UserId),0) as maxUserId from UserMaster ", strArchiveConnectionString)
         If dt.Rows.Count > 0 Then
-            ' An empty UserMaster gives "0", which is shorter than three characters, so Substring
-            ' throws.
+            ' An empty UserMaster gives "0". An id shorter than three characters carries no
+            ' prefix, so the first prefix, 100, is proposed.
+            If dt.Rows(0).Item("maxUserId").ToString.Length < 3 Then Return 100
             cuid = dt.Rows(0).Item("maxUserId").ToString.Substring(0, 3)
             cuid += 1
         End If
@@ -327,8 +326,8 @@ Public Class DataUpgrade
 
                     Catch ex As Exception
 
-                        ' A user whose code throws is logged to Error.txt by LoginName and
-                        ' skipped. The transaction stays open for the remaining users.
+                        ' A user whose code throws is logged to Error.txt by LoginName, and like
+                        ' a failed insert it rolls back every user of this run and stops.
                         If Not IO.File.Exists(strerrorfilename) Then
 
                             Dim swError As StreamWriter = IO.File.CreateText(strerrorfilename)
@@ -341,6 +340,9 @@ Public Class DataUpgrade
                             swError.Flush()
                             swError.Close()
                         End If
+                        myTrans.Rollback()
+                        MsgBox("Error on " & dtExport.Rows(i)("UserName").ToString() & " " & ex.Message)
+                        Exit Sub
                     End Try
 
                     progress += iProgress
@@ -361,16 +363,17 @@ Public Class DataUpgrade
             End If
 
             progress = 100
-            cmdClose.Enabled = True
-            btnImport.Enabled = True
-            btnImportUser.Enabled = True
 
         Catch ex As Exception
             myTrans.Rollback()
             MsgBox(ex.Message)
 
         Finally
-            ' Runs even after the Exit Sub calls above, so the connection is always closed.
+            ' Runs even after the Exit Sub calls above, so the connection is always closed and the
+            ' buttons that Button1_Click disabled come back.
+            cmdClose.Enabled = True
+            btnImport.Enabled = True
+            btnImportUser.Enabled = True
             conn.Close()
             conn.Dispose()
 
@@ -546,7 +549,7 @@ Public Class DataUpgrade
                             ' The log tables must exist before EquipMasterlogManage inserts into
                             ' EquipmentMasterLog_<id>. A failure to create any of them rolls back
                             ' this equipment and ends the run.
-                            If TableIfExist("EquipmentMasterLog_" & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
+                            If TableIfExist("EquipmentMasterLog_" & strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
 
                                 If CreateTable("EquipmentMasterLog_CreateTable", (strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
                                     myTrans.Rollback()
@@ -559,7 +562,7 @@ Public Class DataUpgrade
                                 ActivityLogEntry("EquipmentMasterLog table already created." & vbCrLf)
                             End If
 
-                            If TableIfExist("EquipmentMasterMovingLog_" & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
+                            If TableIfExist("EquipmentMasterMovingLog_" & strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
                                 If CreateTable("EquipmentMasterMovingLog_CreateTable", (strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
                                     myTrans.Rollback()
                                     MsgBox("Error on EquipmentMasterMovingLog_CreateTable " & strName)
@@ -570,7 +573,7 @@ Public Class DataUpgrade
                             Else
                                 ActivityLogEntry("EquipmentMasterMovingLog table already created." & vbCrLf)
                             End If
-                            If TableIfExist("EquipmentMasterHourlyLog_" & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
+                            If TableIfExist("EquipmentMasterHourlyLog_" & strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
                                 If CreateTable("EquipmentMasterHourlyLog_CreateTable", (strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
 
                                     myTrans.Rollback()
@@ -618,10 +621,12 @@ Public Class DataUpgrade
                             swError.Flush()
                             swError.Close()
                         End If
+                        ' Like the early exits above, an exception rolls back this equipment and
+                        ' stops the run.
+                        myTrans.Rollback()
+                        MsgBox("Error on " & dtExport.Rows(i)("EquipmentName").ToString() & " " & ex.Message)
+                        Exit Sub
                     End Try
-                    ' Reached both after a normal pass and after the Catch above. Whatever the
-                    ' equipment wrote before an exception is therefore committed. The early exits
-                    ' above roll back instead.
                     myTrans.Commit()
                 Next
 
@@ -629,9 +634,10 @@ Public Class DataUpgrade
             End If
 
         Catch ex As Exception
-            ' Rolls back whichever equipment transaction is current. Equipment committed earlier
-            ' in the loop is kept.
-            myTrans.Rollback()
+            ' Rolls back whichever equipment transaction is still open, if any. Equipment
+            ' committed earlier in the loop is kept.
+            MsgBox(ex.Message)
+            If myTrans IsNot Nothing AndAlso myTrans.Connection IsNot Nothing Then myTrans.Rollback()
         Finally
             ' Re-enables the buttons that btnImport_Click disabled before starting the worker.
             cmdClose.Enabled = True
@@ -728,9 +734,9 @@ Public Class DataUpgrade
 
                 If fileExists = False Then
                     sw.WriteLine(vbCrLf & "Log maintained at-- " + Date.Now.ToString() + vbCrLf + strMesaage)
+                Else
+                    sw.WriteLine(vbCrLf + "Log maintained at-- " + Date.Now.ToString() + vbCrLf + strMesaage)
                 End If
-
-                sw.WriteLine(vbCrLf + "Log maintained at-- " + Date.Now.ToString() + vbCrLf + strMesaage)
 
 
             End Using
@@ -823,13 +829,16 @@ Public Class DataUpgrade
         Me.ProgressBar2.Value = 0
         Me.ProgressBar2.Maximum = objds.Tables(0).Rows.Count
         Dim dtEquiIdsCheck As Integer = 0
-        ' With no log rows for the equipment, Rows(0) throws here. The exception reaches the
-        ' per-equipment Catch in ImportEquipments. The upper bound depends only on the first row's
-        ' code: Count - 2 for PS, Count - 3 for PHS, Count - 1 for all others.
+        ' An equipment with no log rows has nothing to copy, and its audit trail, alarms and SMS
+        ' still follow in ImportEquipments.
+        If objds.Tables(0).Rows.Count = 0 Then Return 0
+        ' Every code runs to the last row: a row that a reading would take past the end of the
+        ' table counts as another reading, so an incomplete last reading is still written, with
+        ' "0" in its missing slots.
         If objds.Tables(0).Rows(0)("Equipmentcode").ToString.Replace("L1", String.Empty) = "PS" Then
-            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 2
+            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 1
         ElseIf objds.Tables(0).Rows(0)("Equipmentcode").ToString.Replace("L1", String.Empty) = "PHS" Then
-            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 3
+            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 1
         Else
             dtEquiIdsCheck = objds.Tables(0).Rows.Count - 1
         End If
@@ -1046,7 +1055,7 @@ Public Class DataUpgrade
                         ' sensor then fills two neighbouring slots: first row l's value, then row
                         ' l+1's. When the times differ, the second slot gets "0" and count3 = 1,
                         ' so the advance below does not skip row l+1.
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
@@ -1066,7 +1075,7 @@ Public Class DataUpgrade
                 Do While count <= 41
                     If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
@@ -1085,7 +1094,7 @@ Public Class DataUpgrade
                 Do While count <= 61
                     If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
@@ -1104,7 +1113,7 @@ Public Class DataUpgrade
                 Do While count <= 81
                     If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
                         sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & count1.ToString).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
@@ -1123,7 +1132,7 @@ Public Class DataUpgrade
                 Do While count <= 101
                     If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
@@ -1150,13 +1159,13 @@ Public Class DataUpgrade
                         ' Unlike the CI, HC and DC branches, these PS loops pass TriState.True for
                         ' the leading digit, so 0.5 gives "0.5".
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("SensorValue" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
@@ -1177,13 +1186,13 @@ Public Class DataUpgrade
                 Do While count <= 41
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterLowerLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
@@ -1202,13 +1211,13 @@ Public Class DataUpgrade
                 Do While count <= 61
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString).ToString, 1, TriState.True, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterUpperLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
@@ -1227,13 +1236,13 @@ Public Class DataUpgrade
                 Do While count <= 81
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & count1.ToString).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = objds.Tables(0).Rows(l + 2)("ParameterDisplayName" & count1.ToString).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
@@ -1255,13 +1264,13 @@ Public Class DataUpgrade
                     ' NoOfSensors - 1.
                     If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
@@ -1288,19 +1297,19 @@ Public Class DataUpgrade
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
 
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
                             count2 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
+                        If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
                             sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 3).Value = "0"
@@ -1320,19 +1329,19 @@ Public Class DataUpgrade
                 Do While count <= 41
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
                             count2 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
+                        If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
                             sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 3).Value = "0"
@@ -1351,19 +1360,19 @@ Public Class DataUpgrade
                 Do While count <= 61
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
                             count2 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
+                        If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
                             sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 3).Value = "0"
@@ -1382,19 +1391,19 @@ Public Class DataUpgrade
                 Do While count <= 81
                     If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
                         sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & count1.ToString).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = objds.Tables(0).Rows(l + 2)("ParameterDisplayName" & count1.ToString).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
                             count2 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
+                        If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
                             sqlParams(count + 3).Value = objds.Tables(0).Rows(l + 3)("ParameterDisplayName" & count1.ToString).ToString
                         Else
                             sqlParams(count + 3).Value = "0"
@@ -1413,19 +1422,19 @@ Public Class DataUpgrade
                 Do While count <= 101
                     If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
                         sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
+                        If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
                             sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 1).Value = "0"
                             count3 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
+                        If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
                             sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 2).Value = "0"
                             count2 = 1
                         End If
-                        If objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
+                        If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
                             sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
                             sqlParams(count + 3).Value = "0"
@@ -1629,8 +1638,8 @@ Public Class DataUpgrade
 
     ''' <summary>
     ''' Creates the archive parameter list for the equipment through
-    ''' EquipmentMasterParameter_CreateList. Any failure is swallowed. The function has no Return,
-    ''' so callers always get 0.
+    ''' EquipmentMasterParameter_CreateList. A failure is passed on to ImportEquipments, which rolls
+    ''' the equipment back. The function has no Return, so callers always get 0.
     ''' </summary>
     Private Function EquipmentMasterParameters(ByRef EquipmentMasterId As Int64, ByRef EquipmentId As String, ByVal EquipmentType As String, ByVal conn As SqlConnection) As Integer
         Dim strTempQuery As String = String.Empty
@@ -1644,6 +1653,7 @@ Public Class DataUpgrade
             ExecuteNoReturnMsgSP("EquipmentMasterParameter_CreateList", sqlParams, "EquipmentMasterParameter", conn)
 
         Catch ex As Exception
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -1684,9 +1694,9 @@ Public Class DataUpgrade
                 sqlParams(7) = New SqlParameter("@LogDateTime", SqlDbType.DateTime)
                 sqlParams(7).SourceColumn = "AuditTrailDate"
 
-                ' The id is the EquipmentMasterId followed by the row index. For example, 1015 and
-                ' row 12 give 101512.
-                sqlParams(0).Value = Convert.ToInt64(EquipmentMasterId.ToString() & i.ToString())
+                ' The id is the EquipmentMasterId followed by the row index in six digits, so the
+                ' ids of two equipment never meet. For example, 1015 and row 12 give 1015000012.
+                sqlParams(0).Value = Convert.ToInt64(EquipmentMasterId.ToString() & i.ToString("D6"))
                 sqlParams(1).Value = EquipmentMasterId
                 sqlParams(2).Value = IIf(IsDBNull(myds.Tables(0).Rows(i).Item("Parameter")) = True, "", myds.Tables(0).Rows(i).Item("Parameter"))
                 sqlParams(3).Value = IIf(IsDBNull(myds.Tables(0).Rows(i).Item("OldValue")) = True, "", myds.Tables(0).Rows(i).Item("OldValue"))
@@ -1932,9 +1942,12 @@ Public Class DataUpgrade
                     Exit Sub
                 End If
             End If
+            ' As for the equipment import, the buttons stay disabled until the Finally in
+            ' ImportUser, so the two imports, which share myTrans and strPrefix, cannot overlap.
+            cmdClose.Enabled = False
+            btnImport.Enabled = False
+            btnImportUser.Enabled = False
             bgWorker_User.WorkerReportsProgress = True
-            ' No button is disabled here. A second click while bgWorker_User is busy makes
-            ' RunWorkerAsync throw, and the Catch shows that message.
             bgWorker_User.RunWorkerAsync()
 
         Catch ex As Exception

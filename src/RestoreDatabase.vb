@@ -55,8 +55,9 @@ Public Class RestoreDatabase
             Using objSW As New IO.StreamWriter(strFileName, True)
                 If fileExists = False Then
                     objSW.WriteLine(vbNewLine + "Log maintained at-- " + Date.Now.ToString + vbNewLine + strMesaage)
+                Else
+                    objSW.WriteLine(vbNewLine + "Log maintained at-- " + Date.Now.ToString + vbNewLine + strMesaage)
                 End If
-                objSW.WriteLine(vbNewLine + "Log maintained at-- " + Date.Now.ToString + vbNewLine + strMesaage)
             End Using
 
         Catch ex As Exception
@@ -76,6 +77,9 @@ Public Class RestoreDatabase
                 Exit Sub
             End If
 
+            ' Set again by createdb when this click creates the database, which alone a failed
+            ' restore may drop.
+            FlagCreate = False
             '---checking whether database has been created or not.
             Dim strCheckDB As String = "SELECT name FROM sys.databases WHERE name = '" & Replace(strRestoreDBName, "'", "''") & "'"
             Dim daCheckIfDBExists As New SqlClient.SqlDataAdapter(strCheckDB, cnRestoreDB)
@@ -111,6 +115,7 @@ Public Class RestoreDatabase
 
                 If createdb() = False Then
                     MsgBox("Database restoration failed !")
+                    Exit Sub
                 Else
                     MsgBox("Database restoration completed !")
                     CreateLog("Database : " & strRestoreDBName & " Restoration Done.")
@@ -133,10 +138,10 @@ Public Class RestoreDatabase
     End Sub
 
     Private Function createdb() As Boolean
+        Dim sqlConnect As New SqlClient.SqlConnection(strMasterConnectionString)
         Try
             Dim objConnection As New clsConnection
 
-            Dim sqlConnect As New SqlClient.SqlConnection(strMasterConnectionString)
             Dim sqlCmd As SqlClient.SqlCommand
             Dim dbReader As SqlClient.SqlDataReader
             Dim str As String
@@ -153,6 +158,8 @@ Public Class RestoreDatabase
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False
+        Finally
+            sqlConnect.Close()
         End Try
         Return True
     End Function
@@ -177,8 +184,9 @@ Public Class RestoreDatabase
             sqlConnect.Close()
 
         Catch ex As Exception
-            ' The error is passed on to the caller unchanged.
-            Throw
+            ' Shown here, so that the caller still reports the failed restore and turns its
+            ' buttons back on.
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -235,7 +243,7 @@ Public Class RestoreDatabase
                 End If
 
                 ' The database must exist by now, since the click handler creates it when missing.
-                ' Its primary file path becomes the target for every MOVE. With no row, Read finds
+                ' Its primary file path is the target of the MOVE clauses below. With no row, Read finds
                 ' nothing and reading "filename" throws.
                 Dim strLogin As String = "select filename from master..sysdatabases where [name]='" & Replace(strRestoreDBName, "'", "''") & "'"
                 Dim cmdLogin As New SqlClient.SqlCommand(strLogin, cnRestoreDB)
@@ -256,15 +264,19 @@ Public Class RestoreDatabase
                 Dim strRowCount As Integer = dtLogin.Rows.Count
 
                 If strRowCount > 0 Then
+                    Dim blnDataMoved As Boolean = False
                     For i = 0 To dtLogin.Rows.Count - 1
+                        ' Every MOVE after the first is preceded by a comma.
+                        If strCommand <> "" Then strCommand = strCommand & ","
                         If UCase(dtLogin.Rows(i)("Type").ToString()) = "D" Then
-                            strCommand = strCommand & " MOVE '" & Replace(dtLogin.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(strDBMDFPath, "'", "''") & "'"
+                            ' The first data file takes the existing database's path, any further
+                            ' one that path with its row number, e.g. "C:\Data\Shop_2.ndf".
+                            strCommand = strCommand & " MOVE '" & Replace(dtLogin.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(If(blnDataMoved, strDBMDFPath.Substring(0, strDBMDFPath.Length - 4) & "_" & i & ".ndf", strDBMDFPath), "'", "''") & "'"
+                            blnDataMoved = True
                         Else
                             ' The log path is the data path minus its last four characters plus
                             ' "_log.ldf", e.g. "C:\Data\Shop.mdf" becomes "C:\Data\Shop_log.ldf".
-                            ' Only non-"D" rows get a leading comma, so the comma list is valid
-                            ' only when the data file row comes first.
-                            strCommand = strCommand & ", MOVE '" & Replace(dtLogin.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(strDBMDFPath.Substring(0, strDBMDFPath.Length - 4), "'", "''") & "_log.ldf'"
+                            strCommand = strCommand & " MOVE '" & Replace(dtLogin.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(strDBMDFPath.Substring(0, strDBMDFPath.Length - 4), "'", "''") & "_log.ldf'"
 
                         End If
 
@@ -288,7 +300,8 @@ Public Class RestoreDatabase
                 Me.Close()
             Catch ex As Exception
                 ' Error number 5 is treated as finished: access is granted and the form closes
-                ' without dropping the database. Any other error drops the database.
+                ' without dropping the database. Any other error drops the database if this
+                ' restore created it, never one that was there before.
                 If (Err.Number = 5) Then
 
                     GrantASPLOGIN()
@@ -296,9 +309,8 @@ Public Class RestoreDatabase
                     Me.Close()
                 Else
 
-                    ' deletedb rethrows, so if the drop fails the exception leaves this handler
-                    ' and the buttons below stay disabled.
-                    deletedb()
+                    ' deletedb shows its own error, so the buttons below come back either way.
+                    If FlagCreate Then deletedb()
                     MsgBox(Err.Number & " " & ex.Message & " DATABASE RESTORE FAILED. PLEASE TRY AGAIN".ToUpper(), MsgBoxStyle.Information)
                 End If
                 cnRestoreDB.Close()

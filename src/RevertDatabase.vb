@@ -105,7 +105,8 @@ Public Class RevertDatabase
     ''' <summary>
     ''' Rebuilds the equipment list with a placeholder at index 0 whose value is 0. The query must
     ''' return EquipmentName and EquipmentMasterId. Other handlers treat index 0, or value "0", as
-    ''' no equipment chosen. On any error the list is left unchanged.
+    ''' no equipment chosen. On any error the list is emptied and the error shown, so no other
+    ''' department's equipment stays listed.
     ''' </summary>
     Private Sub PopulateEquipmentComboBox(ByVal strQuery As String, ByVal strSelectText As String)
         Try
@@ -153,6 +154,9 @@ Public Class RevertDatabase
             ds.Clear()
             ds.Dispose()
         Catch ex As Exception
+            cmbEquipment.DataSource = Nothing
+            cmbEquipment.Items.Clear()
+            MsgBox(ex.Message)
         Finally
             Conn.Close()
         End Try
@@ -169,8 +173,9 @@ Public Class RevertDatabase
             Using sw As StreamWriter = New StreamWriter(strFileName, True)
                 If Not FileLogExists Then
                     sw.WriteLine(vbCrLf + "Log maintained at-- " + System.DateTime.Now.ToString() + vbCrLf + strMesaage)
+                Else
+                    sw.WriteLine(vbCrLf + "Log maintained at-- " + System.DateTime.Now.ToString() + vbCrLf + strMesaage)
                 End If
-                sw.WriteLine(vbCrLf + "Log maintained at-- " + System.DateTime.Now.ToString() + vbCrLf + strMesaage)
             End Using
         Catch ex As Exception
         End Try
@@ -341,14 +346,18 @@ Public Class RevertDatabase
             myCommand = New SqlClient.SqlCommand(strSQL, Conn)
             myCommand.ExecuteNonQuery()
 
-            ' Deletes by UserId prefix rather than BranchId, so only users whose id begins with
-            ' the prefix from ReturnDeptSuffix go. Names ending in Administrator are kept.
-            strSQL = "delete  from UserMaster where UserId like '" + tempId.ToString + "%'  and  userName not like '%Administrator' "
+            ' Deletes the department's users whose id begins with the prefix from
+            ' ReturnDeptSuffix. That prefix can come from the whole archive, so the BranchId keeps
+            ' other departments' users. Names ending in Administrator are kept.
+            strSQL = "delete  from UserMaster where UserId like '" + tempId.ToString + "%' and BranchId = @BranchId and  userName not like '%Administrator' "
             myCommand = New SqlClient.SqlCommand(strSQL, Conn)
+            myCommand.Parameters.AddWithValue("@BranchId", CmbDepartment.SelectedItem.itemdata)
             myCommand.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox("Delete User Entry For " & eID.ToString() & " Branch. Error:" & ex.Message)
             Return False
+        Finally
+            Conn.Close()
         End Try
         Return True
     End Function
@@ -406,6 +415,8 @@ Public Class RevertDatabase
         Catch ex As Exception
             MsgBox("Delete Equipment Entry For " & eID.ToString() & " Branch. Error:" & ex.Message)
             Return False
+        Finally
+            Conn.Close()
         End Try
         Return True
     End Function

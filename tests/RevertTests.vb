@@ -73,6 +73,28 @@ Public Class RevertTests
         Assert.Equal(3, Archive("SELECT UserId FROM UserMaster").Count)
     End Sub
 
+    ''' <summary>
+    ''' A department whose own users carry no prefix is given one from the whole archive, here
+    ''' Warehouse's 101: the revert still removes no other department's users.
+    ''' </summary>
+    <Fact>
+    Public Sub ADepartmentRevertLeavesOtherDepartmentsUsers()
+        For Each strBranch As String In {"Lab", "Warehouse"}
+            TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO BranchMaster (BranchName, BusinessUnitId) VALUES (@Name, 1)", New SqlParameter("@Name", strBranch))
+        Next
+        For Each strUser As String In {"7|Lab", "1012|Warehouse", "10050|Stores"}
+            TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO UserMaster (UserId, BranchId, UserName) SELECT @Id, BranchId, 'User' FROM BranchMaster WHERE BranchName = @Branch",
+                               New SqlParameter("@Id", strUser.Split("|"c)(0)), New SqlParameter("@Branch", strUser.Split("|"c)(1)))
+        Next
+        OnUi(Sub() frmRevert.Dispose())
+        ClickMenu(WaitForForm("MDIParent1"), "RevertDatabaseToolStripMenuItem")
+        Dim frmLab As Form = WaitForForm("RevertDatabase")
+        OnUi(Sub() Control(Of ComboBox)(frmLab, "CmbDepartment").SelectedIndex = Control(Of ComboBox)(frmLab, "CmbDepartment").FindStringExact("Lab"))
+
+        Assert.Equal("Revert Process Completed..", Click(frmLab, "btnImport", "Yes").Last())
+        Assert.Equal({"7", "1012", "10050"}, Archive("SELECT UserId FROM UserMaster WHERE UserName = 'User' ORDER BY UserId"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeForms()
     End Sub

@@ -26,12 +26,19 @@ Public Class UpgradeTests
 
     ''' <summary>
     ''' On a new archive, which holds only its administrator 1001, the first department chosen is
-    ''' proposed prefix 101.
+    ''' proposed prefix 101. While the users go in, the equipment import cannot be started.
     ''' </summary>
     <Fact>
     Public Sub UsersLandInTheArchiveWithTheProposedPrefixAndTheirAuditTrails()
         Assert.Equal("101", UpgradeForm.ChooseDepartment(frmUpgrade, "Stores"))
-        Assert.Equal({"User Import Successfull !!"}, Import("btnImportUser", "User Import Successfull"))
+        Dim blnEquipmentImportOpen As Boolean = True
+        Dim lstMessages As List(Of String) = Run(Sub()
+                                                     Control(Of Button)(frmUpgrade, "btnImportUser").PerformClick()
+                                                     blnEquipmentImportOpen = Control(Of Button)(frmUpgrade, "btnImport").Enabled
+                                                 End Sub)
+        lstMessages.AddRange(AnswerUntil(Function(l) lstMessages.Concat(l).Any(Function(m) m.StartsWith("User Import Successfull"))))
+        Assert.False(blnEquipmentImportOpen)
+        Assert.Equal({"User Import Successfull !!"}, lstMessages)
 
         Assert.Equal({"1001|1001|NULL|NULL|Administrator|NULL|NULL|NULL|NULL|NULL",
                       "1012|1001|1|D|Operator One|" & clsCryptography.Encrypt("op1") & "|" & clsCryptography.Encrypt("pass1") & "|30|0|True",
@@ -42,7 +49,8 @@ Public Class UpgradeTests
     End Sub
 
     ''' <summary>
-    ''' The users go in one transaction: a user that cannot be written undoes those before it.
+    ''' The users go in one transaction: a user that cannot be written, or whose data cannot be
+    ''' read, undoes those before it.
     ''' </summary>
     <Fact>
     Public Sub AUserThatFailsUndoesTheWholeUserImport()
@@ -52,6 +60,11 @@ Public Class UpgradeTests
         Dim lstMessages As List(Of String) = Import("btnImportUser", "Error on")
         Assert.Equal("Error onSupervisor", lstMessages.Last())
         Assert.Equal({"1001|Administrator", "1003|Taken"}, Archive("SELECT UserId, UserName FROM UserMaster ORDER BY UserId"))
+
+        TestServer.Execute("ICDAS2_1_Archive", "DELETE FROM UserMaster WHERE UserId = 1003")
+        TestServer.Execute("ICDAS2_1_Restore", "UPDATE UserMaster SET LoginName = NULL WHERE UserId = 3")
+        Assert.StartsWith("Error on Supervisor", Import("btnImportUser", "Error on").Last())
+        Assert.Equal({"1001|Administrator"}, Archive("SELECT UserId, UserName FROM UserMaster ORDER BY UserId"))
     End Sub
 
     <Fact>
@@ -69,7 +82,7 @@ Public Class UpgradeTests
                      Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorLowerValue1, SensorUpperValue2, SensorType1, SensorType2, SensorSetValue1, ReviewedApprovedStatus FROM EquipmentMasterLog_1001 ORDER BY LogDateTime"))
         Assert.Equal({"2026-12-01 11:00:00|25.0|60.1|25.2|61.4|T|H|25.0|60.0", "2026-12-01 11:05:00|25.2|60.5|25.3|61.5|T|H|25.0|60.0"},
                      Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorValue4, SensorType1, SensorType2, SensorSetValue1, SensorSetValue2 FROM EquipmentMasterLog_1002 ORDER BY LogDateTime"))
-        Assert.Equal({"10010|1001|Set Value|36|37|Calibration|1002|2026-11-20 12:00:00", "10011|1001|Upper Limit|38|39|Calibration|1002|2026-11-20 12:00:00"},
+        Assert.Equal({"1001000000|1001|Set Value|36|37|Calibration|1002|2026-11-20 12:00:00", "1001000001|1001|Upper Limit|38|39|Calibration|1002|2026-11-20 12:00:00"},
                      Archive("SELECT EquipmentMasterAuditTrailId, EquipmentMasterId, Parameter, ParameterOldValue, ParameterNewValue, Comments, UserId, AuditTrailDate FROM EquipmentMasterAuditTrail ORDER BY 1"))
         Assert.Equal({"1001|2026-12-01 10:20:00|High temperature|1002|2026-12-01 10:25:00|Door closed|0", "1001|2026-12-01 10:40:00|Power failure|NULL|NULL|NULL|0"},
                      Archive("SELECT EquipmentMasterId, AlarmLogDateTime, AlarmEvent, AckUserId, AckDatetime, AckComments, ReviewedApprovedStatus FROM EquipmentMasterAlarmAuditTrail ORDER BY AlarmLogDateTime"))
@@ -77,6 +90,39 @@ Public Class UpgradeTests
         Dim strLog As String = OnUi(Function() Control(Of RichTextBox)(frmUpgrade, "txtActivityLog").Text)
         Assert.Contains("Equipment master log  3 uploaded", strLog)
         Assert.Contains("Equipment master log  4 uploaded", File.ReadAllText(Path.Combine(AppFolder, "DataLog.txt")))
+    End Sub
+
+    ''' <summary>
+    ''' An incomplete last reading is written with zeros; an equipment without log rows still
+    ''' brings its audit trail, alarms and SMS.
+    ''' </summary>
+    <Fact>
+    Public Sub AnIncompleteLastReadingAndAnEmptyLogStillImport()
+        TestServer.Execute("ICDAS2_1_Restore", "INSERT INTO EquipmentDataLog VALUES (8, 2, 2, '2026-12-01 11:10:00', 25.3, 25.4, 25, 20, 30)")
+        TestServer.Execute("ICDAS2_1_Restore", "DELETE FROM EquipmentDataLog WHERE EquipmentId = 1")
+        Choose("Stores", "100")
+        Import("btnImportUser", "User Import Successfull")
+
+        Assert.Equal({"Data Import Successfull !!"}, Import("btnImport", "Data Import Successfull"))
+        Assert.Equal("2026-12-01 11:10:00|25.3|0|25.4|0", Archive("SELECT LogDateTime, SensorValue1, SensorValue2, SensorValue3, SensorValue4 FROM EquipmentMasterLog_1002 ORDER BY LogDateTime").Last())
+        Assert.Empty(Archive("SELECT LogDateTime FROM EquipmentMasterLog_1001"))
+        Assert.Equal(2, Archive("SELECT Parameter FROM EquipmentMasterAuditTrail WHERE EquipmentMasterId = 1001").Count)
+        Assert.Equal(2, Archive("SELECT AlarmEvent FROM EquipmentMasterAlarmAuditTrail WHERE EquipmentMasterId = 1001").Count)
+        Assert.Single(Archive("SELECT MobileNo FROM SMSLog WHERE EquipmentMasterId = 1001"))
+    End Sub
+
+    ''' <summary>
+    ''' An equipment whose data cannot be read is rolled back, and the import stops there.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEquipmentThatFailsIsRolledBack()
+        TestServer.Execute("ICDAS2_1_Restore", "UPDATE AlarmLog SET AckDateTime = NULL WHERE AlarmLogId = 31")
+        Choose("Stores", "100")
+        Import("btnImportUser", "User Import Successfull")
+
+        Assert.StartsWith("Error on Incubator", Import("btnImport", "Error on").Last())
+        Assert.Empty(Archive("SELECT EquipmentMasterId FROM EquipmentMaster"))
+        Assert.Empty(Archive("SELECT EquipmentMasterId FROM EquipmentMasterAuditTrail"))
     End Sub
 
     ''' <summary>
@@ -108,6 +154,9 @@ Public Class UpgradeTests
         Import("btnImportUser", "User Import Successfull")
         Assert.Equal({"Select Department Data Already Uploaded!"}, Click(frmUpgrade, "btnImportUser"))
         Assert.Equal("102", UpgradeForm.ChooseDepartment(frmUpgrade, "Stores"))
+        ' An archive whose ids carry no prefix gets the first one.
+        TestServer.Execute("ICDAS2_1_Archive", "DELETE FROM UserMaster")
+        Assert.Equal("100", UpgradeForm.ChooseDepartment(frmUpgrade, "Stores"))
     End Sub
 
     <Fact>
@@ -117,6 +166,8 @@ Public Class UpgradeTests
         Import("btnImport", "Data Import Successfull")
         Dim strPdf As String = Path.Combine(TestServer.Root, "ActivityLog.pdf")
         Dim intLines As Integer = OnUi(Function() Control(Of RichTextBox)(frmUpgrade, "txtActivityLog").Lines.Length)
+        ' Away from the program folder, as after a file dialog elsewhere.
+        Environment.CurrentDirectory = TestServer.Root
 
         Click(frmUpgrade, "btnExportPDF", strPdf)
         Dim pdfDocument As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(strPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
