@@ -44,13 +44,14 @@ Public Class LoginForm
             ' Both values are encrypted and compared with the stored encrypted values; the name is
             ' not trimmed here, so surrounding spaces must match.
             If clsCryptography.Encrypt(txtLoginName.Text) = strApplicationUserName And clsCryptography.Encrypt(txtUserPassword.Text) = strApplicationPassword Then
-                Me.Dispose(False)
+                Me.Dispose()
                 MDIParent1.Show()
             Else
                 MsgBox("Invalid Login Name or Password !...", MsgBoxStyle.Information)
             End If
         Catch ex As Exception
-            Conn.Close()
+            If Conn IsNot Nothing Then Conn.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Information)
         End Try
     End Sub
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click

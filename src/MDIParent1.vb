@@ -213,24 +213,26 @@ Public Class MDIParent1
                 myCommand.Parameters.AddWithValue("@EmailAlertDelay", MyDataTable.Rows(i)("EmailAlertDelay").ToString)
                 myCommand.Parameters.AddWithValue("@EmailSystem", MyDataTable.Rows(i)("EmailSystem").ToString)
                 ' Convert.ToDateTime throws on a null EmailTime, which ends the whole copy at this
-                ' row. The value is passed as text in day, three-letter month, four-digit year
-                ' form, so the time of day is dropped. The month name follows the current culture.
-                myCommand.Parameters.AddWithValue("@EmailTime", Convert.ToDateTime(MyDataTable.Rows(i)("EmailTime")).ToString("dd-MMM-yyyy"))
+                ' row. The value is passed as a date with its time of day, whatever the culture.
+                myCommand.Parameters.AddWithValue("@EmailTime", Convert.ToDateTime(MyDataTable.Rows(i)("EmailTime")))
                 myCommand.Parameters.AddWithValue("@EmailAddress", MyDataTable.Rows(i)("EmailAddress").ToString)
                 myCommand.Parameters.AddWithValue("@SupervisorEmailAddress", MyDataTable.Rows(i)("SupervisorEmailAddress").ToString)
                 myCommand.Parameters.AddWithValue("@SMSAlertDelay", MyDataTable.Rows(i)("SMSAlertDelay").ToString)
                 myCommand.Parameters.AddWithValue("@SMSSystem", MyDataTable.Rows(i)("SMSSystem").ToString)
                 myCommand.Parameters.AddWithValue("@MobileUserName", MyDataTable.Rows(i)("MobileUserName").ToString)
-                ' ArchiveEmailReminderDate follows the same rule as EmailTime: a null stops the
-                ' copy, and only the date part is sent.
-                myCommand.Parameters.AddWithValue("@ArchiveEmailReminderDate", Convert.ToDateTime(MyDataTable.Rows(i)("ArchiveEmailReminderDate")).ToString("dd-MMM-yyyy"))
+                ' ArchiveEmailReminderDate: a null stops the copy as for EmailTime, and only the
+                ' date part is sent.
+                myCommand.Parameters.AddWithValue("@ArchiveEmailReminderDate", Convert.ToDateTime(MyDataTable.Rows(i)("ArchiveEmailReminderDate")).Date)
                 myCommand.ExecuteNonQuery()
             Next
-            myCommand.Dispose()
+            ' With both tables empty no command was made.
+            If myCommand IsNot Nothing Then myCommand.Dispose()
             Conn.Close()
             MsgBox("Group and Department copied successfully.", MsgBoxStyle.Information)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information)
+        Finally
+            If Conn IsNot Nothing Then Conn.Close()
         End Try
 
     End Sub

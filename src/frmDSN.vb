@@ -50,9 +50,10 @@ Public Class frmDSN
             objP.InvokeMethod("ChangeStartMode", objParams)
             If objController.Status = ServiceControllerStatus.Stopped Or objController.Status = ServiceControllerStatus.Paused Then
                 objController.Start()
-                ' This waits only until the service reaches StartPending. The loop below then
-                ' waits for it to leave that state.
-                objController.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.StartPending)
+                ' This waits until the service reaches StartPending, at most five seconds: a
+                ' service that is already Running by then times out into the Catch. The loop
+                ' below then waits for it to leave that state.
+                objController.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.StartPending, TimeSpan.FromSeconds(5))
             End If
             ' Loop while the service is starting.
             servStatus = True
@@ -83,7 +84,8 @@ Public Class frmDSN
             objP.InvokeMethod("ChangeStartMode", objParams)
             If objController.Status = ServiceControllerStatus.Stopped Or objController.Status = ServiceControllerStatus.Paused Then
                 objController.Start()
-                objController.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.StartPending)
+                ' As above, at most five seconds.
+                objController.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.StartPending, TimeSpan.FromSeconds(5))
             End If
             ' Loop while the service is starting.
             servStatus = True

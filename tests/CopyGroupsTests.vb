@@ -21,7 +21,7 @@ Public Class CopyGroupsTests
         Dim drBranch As DataRow = TestServer.Query("ICDAS2_1_Archive", "SELECT BranchName, BusinessUnitId, EmailTime, ArchiveEmailReminderDate, EmailSystem, UserId FROM BranchMaster").Rows.Cast(Of DataRow)().Single()
         Assert.Equal("Stores", drBranch("BranchName"))
         Assert.Equal(1, drBranch("BusinessUnitId"))
-        Assert.Equal(New Date(2026, 12, 1), drBranch("EmailTime"))
+        Assert.Equal(New Date(2026, 12, 1, 8, 30, 0), drBranch("EmailTime"))
         Assert.Equal(New Date(2026, 12, 31), drBranch("ArchiveEmailReminderDate"))
         Assert.Equal(True, drBranch("EmailSystem"))
         Assert.Equal(1001L, drBranch("UserId"))
@@ -36,6 +36,15 @@ Public Class CopyGroupsTests
 
         Assert.Equal({"Object cannot be cast from DBNull to other types."}, ClickMenu(LogIn(), "CopyGroupsAndDepartmentsToolStripMenuItem"))
         Assert.Equal({"Stores"}, TestServer.Query("ICDAS2_1_Archive", "SELECT BranchName FROM BranchMaster").Rows.Cast(Of DataRow)().Select(Function(r) r(0)))
+    End Sub
+
+    <Fact>
+    Public Sub EmptySourcesCopyNothingAndSaySo()
+        TestServer.Execute("ICDAS2_1", "DELETE FROM BranchMaster")
+        TestServer.Execute("ICDAS2_1", "DELETE FROM BusinessUnit")
+
+        Assert.Equal({"Group and Department copied successfully."}, ClickMenu(LogIn(), "CopyGroupsAndDepartmentsToolStripMenuItem"))
+        Assert.Empty(TestServer.Query("ICDAS2_1_Archive", "SELECT BranchName FROM BranchMaster").Rows)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
