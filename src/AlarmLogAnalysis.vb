@@ -163,15 +163,15 @@ Public NotInheritable Class AlarmLogAnalysis
         Catch ex As Exception
             MessageBox.Show("There was an error creating the Excel file", "Error Creating File", MessageBoxButtons.OK)
         Finally
+            ReleaseObject(app)
+            ReleaseObject(book)
+            ReleaseObject(sheet)
             app = Nothing
             book = Nothing
             sheet = Nothing
             LMColumnCount = Nothing
             LMRowCount = Nothing
             Me.Cursor = Cursors.Default
-            ReleaseObject(app)
-            ReleaseObject(book)
-            ReleaseObject(sheet)
         End Try
     End Sub
 
@@ -283,6 +283,7 @@ Public NotInheritable Class AlarmLogAnalysis
                         Catch ex As Exception
                             ' Any other error leaves the method, so the grid is not filled.
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            Conn.Close()
                             Exit Sub
                         End Try
 DoNext:
@@ -386,10 +387,9 @@ DoNext:
             TempConnection.ConnectionString = strConnectionString
             TempConnection.Open()
             MyDataSet = New DataSet
-            ' The dates come from the pickers' text, which holds minutes only, so 23:59:59 reaches
-            ' the procedure as 23:59:00.
-            MyDataTable = GetDataset("Exec AlarmAuditTrail_rpt '" & Convert.ToDateTime(qsrReportFromDate.Text).ToString("yyyy-MMM-dd HH:mm:ss") _
-                                     & "','" & Convert.ToDateTime(qsrReportToDate.Text).ToString("yyyy-MMM-dd HH:mm:ss") _
+            ' The dates are the pickers' full values, seconds included, as the delete uses them.
+            MyDataTable = GetDataset("Exec AlarmAuditTrail_rpt '" & qsrReportFromDate.Value.ToString("yyyy-MMM-dd HH:mm:ss") _
+                                     & "','" & qsrReportToDate.Value.ToString("yyyy-MMM-dd HH:mm:ss") _
                                      & "',0,''," & qsrEquipmentName.SelectedItem.ItemData.ToString _
                                      & ",'',-1")
             If MyDataTable.Rows.Count > 0 Then

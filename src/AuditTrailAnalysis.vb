@@ -306,15 +306,15 @@ Public NotInheritable Class AuditTrailAnalysis
         Catch ex As Exception
             MessageBox.Show("There was an error creating the Excel file", "Error Creating File", MessageBoxButtons.OK)
         Finally
+            ReleaseObject(excelapp)
+            ReleaseObject(xlBook)
+            ReleaseObject(xlSheet)
             excelapp = Nothing
             xlBook = Nothing
             xlSheet = Nothing
             iCol = Nothing
             iRow = Nothing
             Me.Cursor = Cursors.Default
-            ReleaseObject(excelapp)
-            ReleaseObject(xlBook)
-            ReleaseObject(xlSheet)
         End Try
     End Sub
 
@@ -431,6 +431,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             End If
                         Catch myerror As Exception
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            MyConnection.Close()
                             Exit Sub
                         End Try
                     Next
@@ -524,6 +525,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             End If
                         Catch myerror As Exception
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            MyConnection.Close()
                             Exit Sub
                         End Try
                     Next
@@ -621,13 +623,14 @@ Public NotInheritable Class AuditTrailAnalysis
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
                                     kprddt.ImportRow(DtSet.Tables(0).Rows(k))
-                                    If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+                                    If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("AlarmLogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
                                 End If
                             End If
                         Catch myerror As Exception
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            MyConnection.Close()
                             Exit Sub
                         End Try
                     Next
@@ -709,6 +712,8 @@ Public NotInheritable Class AuditTrailAnalysis
                                         flag = 1
                                     ElseIf UCase(DtSet.Tables(0).Rows(k)("SMSStatus")) = "FAILED" Then
                                         flag = 2
+                                    Else
+                                        flag = 0
                                     End If
                                     If DtSet.Tables(0).Rows(k)("SMSLogId") <> 0 Then
                                         strSQL = "Update SMSLog Set SMSDateTime='" & TranslateDateTime(DtSet.Tables(0).Rows(k)("SMSDateTime")) & "'" & ", MobileUserName='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("MobileUserName")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("MobileUserName"))) & "'" & ", MobileNo='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("MobileNo")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("MobileNo"))) & "'" & ", SMSMessage='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("SMSMessage")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("SMSMessage"))) & "'" & ", SMSStatus=" & flag & " Where SMSLogId = " & CLng(DtSet.Tables(0).Rows(k)("SMSLogId")).ToString
@@ -722,13 +727,14 @@ Public NotInheritable Class AuditTrailAnalysis
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
                                     kprddt.ImportRow(DtSet.Tables(0).Rows(k))
-                                    If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+                                    If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("SMSDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
                                 End If
                             End If
                         Catch myerror As Exception
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            MyConnection.Close()
                             Exit Sub
                         End Try
                     Next
@@ -803,12 +809,14 @@ Public NotInheritable Class AuditTrailAnalysis
                                 kprddt.ImportRow(DtSet.Tables(0).Rows(k))
                             Else
                                 Try
-                                    If UCase(DtSet.Tables(0).Rows(k)("SMSStatus")) = "PENDING" Then
+                                    If UCase(DtSet.Tables(0).Rows(k)("EmailStatus")) = "PENDING" Then
                                         flag = 0
-                                    ElseIf UCase(DtSet.Tables(0).Rows(k)("SMSStatus")) = "SENT" Then
+                                    ElseIf UCase(DtSet.Tables(0).Rows(k)("EmailStatus")) = "SENT" Then
                                         flag = 1
-                                    ElseIf UCase(DtSet.Tables(0).Rows(k)("SMSStatus")) = "FAILED" Then
+                                    ElseIf UCase(DtSet.Tables(0).Rows(k)("EmailStatus")) = "FAILED" Then
                                         flag = 2
+                                    Else
+                                        flag = 0
                                     End If
 
                                     If DtSet.Tables(0).Rows(k)("EmailLogId") <> 0 Then
@@ -823,13 +831,14 @@ Public NotInheritable Class AuditTrailAnalysis
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
                                     kprddt.ImportRow(DtSet.Tables(0).Rows(k))
-                                    If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+                                    If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("EmailDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
                                 End If
                             End If
                         Catch myerror As Exception
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            MyConnection.Close()
                             Exit Sub
                         End Try
                     Next
@@ -854,6 +863,7 @@ Public NotInheritable Class AuditTrailAnalysis
     Private Sub cmdDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDelete.Click
         Dim Conn As SqlConnection
         Dim i As Integer
+        Dim sqlParams() As SqlParameter = {}
         If MsgBox("ARE YOU SURE YOU WANT TO DELETE LOG ? ", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Conn = New SqlConnection()
             lblError.Text = String.Empty
@@ -863,7 +873,7 @@ Public NotInheritable Class AuditTrailAnalysis
                     strQuery = strQuery & " and userId=" & qsrUserName.SelectedItem.ItemData.ToString
                 End If
                 If qsrFilterParameter.Text.Trim <> String.Empty Then
-                    strQuery = strQuery & " And  LogEvent like '% " & qsrFilterParameter.Text.Replace("'", "''") & "%'"
+                    strQuery = strQuery & " And  LogEvent like '%" & qsrFilterParameter.Text.Replace("'", "''") & "%'"
                 End If
 
             ElseIf strType = "E" Then
@@ -875,7 +885,7 @@ Public NotInheritable Class AuditTrailAnalysis
                     strQuery = strQuery & " and EquipmentMasterId=" & qsrEquipmentName.SelectedItem.ItemData.ToString
                 End If
                 If qsrFilterParameter.Text.Trim <> String.Empty Then
-                    strQuery = strQuery & " And  Parameter like '% " & qsrFilterParameter.Text.Replace("'", "''") & "%'"
+                    strQuery = strQuery & " And  Parameter like '%" & qsrFilterParameter.Text.Replace("'", "''") & "%'"
                 End If
             ElseIf strType = "A" Then
                 strQuery = "Delete from EquipmentMasterAlarmAuditTrail where AlarmLogDateTime between '" & (qsrReportFromDate.Value).ToString("yyyy-MM-dd HH:mm:ss") & "' and '" & (qsrReportToDate.Value).ToString("yyyy-MM-dd HH:mm:ss") & "'"
@@ -886,7 +896,7 @@ Public NotInheritable Class AuditTrailAnalysis
                     strQuery = strQuery & " and EquipmentMasterId=" & qsrEquipmentName.SelectedItem.ItemData.ToString
                 End If
                 If qsrFilterParameter.Text.Trim <> String.Empty Then
-                    strQuery = strQuery & " And  AlarmEvent like '% " & qsrFilterParameter.Text.Replace("'", "''") & "%'"
+                    strQuery = strQuery & " And  AlarmEvent like '%" & qsrFilterParameter.Text.Replace("'", "''") & "%'"
                 End If
             ElseIf strType = "S" Then
                 strQuery = "Delete from SMSAuditTrail where SMSDateTime between '" & (qsrReportFromDate.Value).ToString("yyyy-MM-dd HH:mm:ss") & "' and '" & (qsrReportToDate.Value).ToString("yyyy-MM-dd HH:mm:ss") & "'"
@@ -894,11 +904,20 @@ Public NotInheritable Class AuditTrailAnalysis
                     strQuery = strQuery & " and EquipmentMasterId=" & qsrEquipmentName.SelectedItem.ItemData.ToString
                 End If
                 If qsrFilterParameter.Text.Trim <> String.Empty Then
-                    strQuery = strQuery & " And  MobileNo like '% " & qsrFilterParameter.Text.Replace("'", "''") & "%'"
+                    strQuery = strQuery & " And  MobileNo like '%" & qsrFilterParameter.Text.Replace("'", "''") & "%'"
                 End If
-
+            ElseIf strType = "EM" Then
+                strQuery = "Delete from EmailLog where EmailDateTime between @FromDate and @ToDate"
+                If qsrEquipmentName.SelectedIndex > 0 Then
+                    strQuery = strQuery & " and EquipmentMasterId=@EquipmentMasterId"
+                End If
+                If qsrFilterParameter.Text.Trim <> String.Empty Then
+                    strQuery = strQuery & " And  EmailToAddress like '%' + @Filter + '%'"
+                End If
+                sqlParams = {New SqlParameter("@FromDate", qsrReportFromDate.Value), New SqlParameter("@ToDate", qsrReportToDate.Value),
+                             New SqlParameter("@EquipmentMasterId", qsrEquipmentName.SelectedItem.ItemData), New SqlParameter("@Filter", qsrFilterParameter.Text)}
             End If
-            If UpdateTableQuery(strQuery) = False Then
+            If UpdateTableQuery(strQuery, sqlParams) = False Then
                 MsgBox("RECORDS DELETION FAILED", MsgBoxStyle.Information)
             Else
                 MsgBox("RECORDS DELETE SUCCESSFULLY", MsgBoxStyle.Information)

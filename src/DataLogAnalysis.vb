@@ -309,8 +309,8 @@ Public NotInheritable Class DataLogAnalysis
                         Else
                             app.Cells(iRow, iCol) = datRow(datCol.ColumnName)
                             If datCol.ColumnName.ToLower <> "EquipmentMasterId".ToLower And datCol.ColumnName.ToLower <> "EquipmentMasterLogId".ToLower Then
-                                ' Sensor cells show one decimal place.
-                                workSheet.Cells(iRow, iCol).NumberFormat = "##0.0;"
+                                ' Sensor cells show one decimal place, negative ones with their sign.
+                                workSheet.Cells(iRow, iCol).NumberFormat = "##0.0"
                             End If
                         End If
                         If datCol.ColumnName.Contains("SensorLowerLowerValue") Then
@@ -418,15 +418,15 @@ Public NotInheritable Class DataLogAnalysis
         Catch ex As Exception
             MessageBox.Show("There was an error creating the Excel file", "Error Creating File", MessageBoxButtons.OK)
         Finally
+            ReleaseObject(app)
+            ReleaseObject(workBook)
+            ReleaseObject(workSheet)
             app = Nothing
             workBook = Nothing
             workSheet = Nothing
             iCol = 0
             iRow = 0
             Me.Cursor = Cursors.Default
-            ReleaseObject(app)
-            ReleaseObject(workBook)
-            ReleaseObject(workSheet)
 
         End Try
     End Sub
@@ -464,7 +464,7 @@ Public NotInheritable Class DataLogAnalysis
                 MsgBox("Please Select Excel File ..")
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Information)
         End Try
         PictureLoading.Visible = False
         lblExporting.Visible = False
@@ -618,6 +618,7 @@ Public NotInheritable Class DataLogAnalysis
                             ' whole import here. Earlier rows are already saved and the grid is
                             ' not updated.
                             MsgBox("Invalid Excel Sheet", MsgBoxStyle.Information)
+                            objxlsconnection.Close()
                             Exit Sub
                         End Try
 NextRow:

@@ -120,13 +120,14 @@ Module modGeneral
 		drMenu.Close()
 	End Sub
 
-	Function UpdateTableQuery(ByVal strTempQuery As String) As Boolean
+	Function UpdateTableQuery(ByVal strTempQuery As String, ByVal ParamArray sqlParams() As SqlParameter) As Boolean
 		Dim DBConn As New SqlConnection(strArchiveConnectionString)
 		Try
 			DBConn.Open()
 
 			Dim DBCmd As New SqlCommand(strTempQuery, DBConn)
 			DBCmd.CommandType = CommandType.Text
+			DBCmd.Parameters.AddRange(sqlParams)
 
 			DBCmd.ExecuteNonQuery()
 			DBCmd.Dispose()

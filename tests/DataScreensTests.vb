@@ -74,6 +74,10 @@ Public Class DataScreensTests
                       "LogDateTime|LowerLowerValue1|LowerValue1|SetValue1|Value1|UpperValue1|UpperUpperValue1|Type1|LowerLowerValue2|LowerValue2|SetValue2|Value2|UpperValue2|UpperUpperValue2|Type2",
                       "2026-Dec-01 10:00:00|30.0|35.0|37.0|36.5|39.0|40.0|T|30.0|35.0|37.0|41.5|39.0|40.0|T",
                       "2026-Dec-01 10:05:00|30.0|35.0|37.0|36.5|39.0|40.0|T|30.0|35.0|37.0|41.5|39.0|40.0|T"}, lstRows)
+        ' Sensor cells show one decimal, a negative reading with its sign.
+        Using fsBook As New FileStream(strWorkbook, FileMode.Open, FileAccess.Read)
+            Assert.Equal("##0.0", New NPOI.HSSF.UserModel.HSSFWorkbook(fsBook).GetSheetAt(0).GetRow(1).GetCell(1).CellStyle.GetDataFormatString())
+        End Using
     End Sub
 
     <Fact>
@@ -154,6 +158,7 @@ Public Class DataScreensTests
     <InlineData("mnuEquipmentAuditTrail", "qsrEquipmentName", "Incubator", "EquipmentMasterAuditTrail (EquipmentMasterAuditTrailId, EquipmentMasterId, AuditTrailDate) VALUES (abs(random()), 1001, @When)", "AuditTrailDate FROM EquipmentMasterAuditTrail")>
     <InlineData("mnuAlarmAuditTrail", "qsrEquipmentName", "Incubator", "EquipmentMasterAlarmAuditTrail (EquipmentMasterId, AlarmLogDateTime) VALUES (1001, @When)", "AlarmLogDateTime FROM EquipmentMasterAlarmAuditTrail")>
     <InlineData("mnuSMSAuditTrial", "qsrEquipmentName", "Incubator", "SMSAuditTrail (EquipmentMasterId, SMSDateTime) VALUES (1001, @When)", "SMSDateTime FROM SMSAuditTrail")>
+    <InlineData("mnuEmailAuditTrial", "qsrEquipmentName", "Incubator", "EmailLog (EquipmentMasterId, EmailDateTime) VALUES (1001, @When)", "EmailDateTime FROM EmailLog")>
     Public Sub AnAuditTrailDeleteRemovesItsRangeOnly(ByVal strItem As String, ByVal strList As String, ByVal strChoice As String, ByVal strInsert As String, ByVal strSelect As String)
         For Each strWhen As String In {"2026-12-01 08:00:00", "2026-12-02 08:00:00"}
             TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO " & strInsert, New SqlParameter("@When", strWhen))
@@ -163,6 +168,22 @@ Public Class DataScreensTests
 
         Assert.Equal({"ARE YOU SURE YOU WANT TO DELETE LOG ? ", "RECORDS DELETE SUCCESSFULLY"}, Click(frmTrail, "cmdDelete", "Yes"))
         Assert.Equal({"2026-12-02 08:00:00"}, Archive("SELECT " & strSelect))
+    End Sub
+
+    ''' <summary>
+    ''' The filter matches the field anywhere, its start included.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAuditTrailDeleteKeepsWhatItsFilterDoesNotMatch()
+        For Each strMobile As String In {"5550101", "4440101"}
+            TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO SMSAuditTrail (EquipmentMasterId, SMSDateTime, MobileNo) VALUES (1001, '2026-12-01 08:00:00', @Mobile)", New SqlParameter("@Mobile", strMobile))
+        Next
+        Dim frmTrail As Form = Open("mnuSMSAuditTrial", "AuditTrailAnalysis")
+        Choose(frmTrail, "qsrEquipmentName", "Incubator")
+        OnUi(Sub() Control(Of TextBox)(frmTrail, "qsrFilterParameter").Text = "555")
+
+        Click(frmTrail, "cmdDelete", "Yes")
+        Assert.Equal({"4440101"}, Archive("SELECT MobileNo FROM SMSAuditTrail"))
     End Sub
 
     <Fact>
