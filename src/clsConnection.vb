@@ -26,6 +26,7 @@ Public Class clsConnection
         Dim myConn As New SqlClient.SqlConnection(strConnectionString)
 
         myConn.Open()
+        myConn.Close()
         Return True
 L0:
         Return False
@@ -54,6 +55,7 @@ L0:
         Dim strRecord As Long = 0
 
         Dim foundComponent As Control
+        MyDataSet = Nothing
 
         ' A null ProcedureName is sent as an empty string, so the metadata query still runs.
         lSQLCommand = "Execute SysObjects_ListData @ProcName"
@@ -203,8 +205,8 @@ L0:
             End Try
             ObjCommand.Dispose()
         End If
-        ' MyDataSet is a class field, so on a path that does not fill it, this returns whatever an
-        ' earlier call left, or Nothing.
+        If Not RS.IsClosed Then RS.Close()
+        ' MyDataSet is cleared on entry, so a path that does not fill it returns Nothing.
         Return MyDataSet
     End Function
 
@@ -344,6 +346,7 @@ L0:
             ObjCommand.Dispose()
 
         End If
+        If Not RS.IsClosed Then RS.Close()
 
         ExecuteUpdateData = strRecord
     End Function
@@ -430,7 +433,7 @@ L0:
                                 If lParaType.ToUpper = "Image".ToUpper Then
                                     ' Any other input reads the grid cell named after the first
                                     ' four characters are dropped, so "@colQty" reads cell "Qty".
-                                    ObjParameter.Value = GetImgValue(Grid.Rows(i).Cells(lParaName.Substring(4)).Value).GetBuffer()
+                                    ObjParameter.Value = GetImgValue(Grid.Rows(i).Cells(lParaName.Substring(4)).Value).ToArray()
                                 Else
                                     ' And binds tighter than Or, so this reads as (Right And Menu)
                                     ' Or (Right And Print).
@@ -473,6 +476,8 @@ L0:
                 End Try
                 ObjCommand.Dispose()
             End If
+            ' Closed on every path, or the next row's ExecuteReader fails on the connection.
+            If Not RS.IsClosed Then RS.Close()
         Next i
         ExecuteUpdateData = strRecord
     End Function
@@ -602,6 +607,7 @@ L0:
             ObjCommand.Dispose()
 
         End If
+        If Not RS.IsClosed Then RS.Close()
         ChangePassword = strRecord
     End Function
 
@@ -610,8 +616,9 @@ L0:
     ''' </summary>
     Public Function GetImgValue(ByVal GirdImg1 As Image) As MemoryStream
         Using mstream As New MemoryStream()
-            Dim iBitmap As Bitmap = New Bitmap(GirdImg1)
-            iBitmap.Save(mstream, GirdImg1.RawFormat)
+            Using iBitmap As Bitmap = New Bitmap(GirdImg1)
+                iBitmap.Save(mstream, GirdImg1.RawFormat)
+            End Using
             Return mstream
         End Using
     End Function
@@ -749,6 +756,8 @@ L0:
                     gblErrorMsg = ObjCommand.Parameters("@ReturnMessage").Value
                 End If
             Catch ex As Exception
+                ' A failed call is no login, whatever an earlier call left.
+                gblUserAuthentication = ""
                 gblUserId = ""
                 gblUserGroupId = ""
                 gblLoginName = ""
@@ -759,6 +768,7 @@ L0:
             End Try
             ObjCommand.Dispose()
         End If
+        If Not RS.IsClosed Then RS.Close()
         Return strRecord
     End Function
 
@@ -779,7 +789,7 @@ L0:
             Case "SMALLINT"
                 functionReturnValue = SqlDbType.SmallInt
             Case "NVARCHAR"
-                functionReturnValue = SqlDbType.VarChar
+                functionReturnValue = SqlDbType.NVarChar
             Case "VARCHAR"
                 functionReturnValue = SqlDbType.VarChar
             Case "CHAR"
@@ -789,7 +799,7 @@ L0:
             Case "DATE"
                 functionReturnValue = SqlDbType.Date
             Case "FLOAT"
-                functionReturnValue = SqlDbType.Int
+                functionReturnValue = SqlDbType.Float
             Case "MONEY"
                 functionReturnValue = SqlDbType.Money
             Case "DECIMAL"

@@ -195,8 +195,8 @@ Module modGeneral
 
 	Public Function DeleteRecords(ByVal strSearchCode As String, ByVal lngRecordId As String) As Boolean
 
+		Dim cnn As New SqlConnection
 		Try
-			Dim cnn As New SqlConnection
 			Dim cmd As New SqlCommand
 			Dim dr As SqlDataReader
 			Dim i As Integer
@@ -226,7 +226,9 @@ Module modGeneral
 			dr.Close()
 
 		Catch ex As Exception
-
+			MsgBox(ex.Message, MsgBoxStyle.Information)
+		Finally
+			cnn.Close()
 		End Try
 	End Function
 
@@ -402,7 +404,9 @@ Module modGeneral
 				' The SearchReport text is split on "#": procedure name, report name, title, then
 				' the "@"-separated parameter names.
 				aryData = SQLDr("SearchReport").ToString.Split("#")
-				aryParameters = aryData(3).ToString.Split("@")
+				strParameters = ""
+				lstParamValues.Clear()
+				aryParameters = If(aryData.Length >= 4, aryData(3).ToString.Split("@"), New String() {})
 
 				i = 0
 
@@ -455,8 +459,10 @@ Module modGeneral
 
 				Next i
 
-				cnnReport.ConnectionString = strConnectionString
-				cnnReport.Open()
+				If cnnReport.State = ConnectionState.Closed Then
+					cnnReport.ConnectionString = strConnectionString
+					cnnReport.Open()
+				End If
 
 				Dim strPlaceholders As String = ""
 				Dim k As Integer
@@ -499,7 +505,7 @@ Module modGeneral
 		Catch ex As Exception
 			MsgBox(ex.Message, MsgBoxStyle.Information)
 		Finally
-			SQLDr.Close()
+			If SQLDr IsNot Nothing Then SQLDr.Close()
 			cnn.Close()
 			cnnReport.Close()
 		End Try
@@ -798,7 +804,7 @@ errHand:
 		Catch
 			Throw
 		Finally
-			If DBConn.State = ConnectionState.Closed Then
+			If DBConn.State = ConnectionState.Open Then
 				DBsqlcmd.Dispose()
 				DBConn.Close()
 				DBConn.Dispose()
@@ -834,7 +840,7 @@ errHand:
 		Catch
 			Throw
 		Finally
-			If DBConn.State = ConnectionState.Closed Then
+			If DBConn.State = ConnectionState.Open Then
 				DBsqlcmd.Dispose()
 				DBConn.Close()
 				DBConn.Dispose()
