@@ -38,7 +38,7 @@ Public Class clsForm
 
     Public Sub SelectTab(ByVal frmActive As Form, ByVal strTab As String)
         Dim objctlControlsThis As Control
-        For Each objctlControlsThis In frmActive.Controls
+        For Each objctlControlsThis In frmActive.Controls.Find(strTab, True)
             If TypeOf objctlControlsThis Is TabPage And objctlControlsThis.Name = strTab Then
                 CType(frmActive.Controls.Item("sstMainTab"), TabControl).SelectedTab = CType(objctlControlsThis, TabPage)
             End If
@@ -65,7 +65,7 @@ Public Class clsForm
     End Sub
 
     Public Function Status(ByVal frmActive As Form, ByVal strTab As String) As Boolean
-        If frmActive.Controls.Item("frmCityMaster").Focus() Then
+        If CType(frmActive.Controls.Item("sstMainTab"), TabControl).SelectedTab.Name = strTab Then
             Return True
         Else
             Return False

@@ -183,7 +183,7 @@ Public Class clsGeneralFunction
 
     'function returns apppath for the current appdomain path of his current assembly
     Public Function App_Path() As String
-        App_Path = System.AppDomain.CurrentDomain.RelativeSearchPath
+        App_Path = System.AppDomain.CurrentDomain.BaseDirectory
     End Function
 
     'function returns a new odbcdataadaptercalled from odbcconnection function returns a table by getting the query string
@@ -564,8 +564,8 @@ Public Class clsGeneralFunction
             End If
         ElseIf TypeName(varObj) = "ListBox" Then
             If intLength <= 0 Then
-                For intForCount1 = 0 To varObj.ListCount - 1
-                    If varObj.Selected(intForCount1) = True Then
+                For intForCount1 = 0 To varObj.Items.Count - 1
+                    If varObj.GetSelected(intForCount1) = True Then
                         Return True
                     End If
                 Next
@@ -654,7 +654,7 @@ Public Class clsGeneralFunction
         Dim objConnection As New OdbcConnection(strConnectionString)
         objConnection.Open()
 
-        Dim strQstr As String = "SELECT " & " MAX(" & strFieldName & ") " & " AS MaxId" & " FROM " & strTableName
+        Dim strQstr As String = "SELECT " & " MAX(" & strFieldName & ") " & " AS MaxId" & " FROM " & strTableName & " " & strClause
         Dim objOdbccmd As New OdbcCommand(strQstr, objConnection)
         Dim objOdbcReader As OdbcDataReader = objOdbccmd.ExecuteReader()
         While (objOdbcReader.Read())

@@ -35,13 +35,13 @@ Module modProjectRelatedFunction
             Dim conMaxId As New SqlConnection(strConnectionString)
             conMaxId.Open()
             strMaxId = ""
-            strMaxId = "SELECT MAX(" & strFieldName & ") AS MaxId FROM " & strTableName
+            strMaxId = "SELECT MAX(" & strFieldName & ") AS MaxId FROM " & strTableName & " " & strClause
 
             cmdMaxId = New SqlCommand(strMaxId, conMaxId)
             rdMaxId = cmdMaxId.ExecuteReader
             GetMaxIdOfGivenTable = 0
             While rdMaxId.Read
-                GetMaxIdOfGivenTable = rdMaxId("MaxId")
+                GetMaxIdOfGivenTable = IIf(IsDBNull(rdMaxId("MaxId")), 0, rdMaxId("MaxId"))
             End While
             If (GetMaxIdOfGivenTable = 0) Then
                 GetMaxIdOfGivenTable = 1
@@ -527,7 +527,7 @@ Module modProjectRelatedFunction
         Catch ex As Exception
             Return
         Finally
-            sqlConn.Close()
+            Conn.Close()
         End Try
     End Sub
 
@@ -626,7 +626,7 @@ Module modProjectRelatedFunction
             cmbObj.Items.Add(New clsMyList("57600", 57600))
             cmbObj.Items.Add(New clsMyList("115200", 115200))
             cmbObj.Items.Add(New clsMyList("230400", 230400))
-            cmbObj.Items.Add(New clsMyList("468000", 468000))
+            cmbObj.Items.Add(New clsMyList("460800", 460800))
             cmbObj.Items.Add(New clsMyList("921600", 921600))
             cmbObj.SelectedIndex = 0
         Catch ex As Exception
