@@ -32,7 +32,7 @@ Public Class DataUpgrade
     ''' <summary>
     ''' The single transaction that UpdateTableQuery, ExecuteInsertCommand, CreateTable and both
     ''' stored-procedure helpers attach to their commands. ImportUser and ImportEquipments each
-    ''' replace it, so both import buttons disable the buttons until their import ends.
+    ''' replace it, so both import buttons disable all three buttons until their import ends.
     ''' </summary>
     Dim myTrans As SqlTransaction
 
