@@ -16,7 +16,7 @@ Public Class LoginForm
         Me.Height = Screen.PrimaryScreen.Bounds.Height
         Me.Text = strApplicationName.ToString.ToUpper + " LOGIN "
         Try
-            apiRemoveMenu(apiGetSystemMenu(Me.Handle.ToInt32, 0), &HF060, 0)
+            apiRemoveMenu(apiGetSystemMenu(Me.Handle.ToInt32, 0), SC_CLOSE, MF_BYCOMMAND)
             lblApplicationName.Text = strApplicationName
             txtLoginName.Focus()
             strFomrName = "LoginForm"

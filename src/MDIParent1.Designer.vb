@@ -73,11 +73,11 @@ Me.ToolStripDropDownButton2 = New System.Windows.Forms.ToolStripDropDownButton()
 Me.mnuDatalog = New System.Windows.Forms.ToolStripMenuItem()
 Me.mnuAlarmLog = New System.Windows.Forms.ToolStripMenuItem()
 Me.ToolStripDropDownButton1 = New System.Windows.Forms.ToolStripDropDownButton()
-Me.mnuUserAuditTrial = New System.Windows.Forms.ToolStripMenuItem()
+Me.mnuUserAuditTrail = New System.Windows.Forms.ToolStripMenuItem()
 Me.mnuEquipmentAuditTrail = New System.Windows.Forms.ToolStripMenuItem()
 Me.mnuAlarmAuditTrail = New System.Windows.Forms.ToolStripMenuItem()
-Me.mnuEmailAuditTrial = New System.Windows.Forms.ToolStripMenuItem()
-Me.mnuSMSAuditTrial = New System.Windows.Forms.ToolStripMenuItem()
+Me.mnuEmailAuditTrail = New System.Windows.Forms.ToolStripMenuItem()
+Me.mnuSMSAuditTrail = New System.Windows.Forms.ToolStripMenuItem()
 Me.ToolStripDropDownButton3 = New System.Windows.Forms.ToolStripDropDownButton()
 Me.CopyGroupsAndDepartmentsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
 Me.MenuRestoreDB = New System.Windows.Forms.ToolStripMenuItem()
@@ -438,7 +438,7 @@ Me.mnuAlarmLog.Visible = False
 '
 'ToolStripDropDownButton1
 '
-Me.ToolStripDropDownButton1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuUserAuditTrial, Me.mnuEquipmentAuditTrail, Me.mnuAlarmAuditTrail, Me.mnuEmailAuditTrial, Me.mnuSMSAuditTrial})
+Me.ToolStripDropDownButton1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuUserAuditTrail, Me.mnuEquipmentAuditTrail, Me.mnuAlarmAuditTrail, Me.mnuEmailAuditTrail, Me.mnuSMSAuditTrail})
 Me.ToolStripDropDownButton1.Image = CType(resources.GetObject("ToolStripDropDownButton1.Image"), System.Drawing.Image)
 Me.ToolStripDropDownButton1.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
 Me.ToolStripDropDownButton1.ImageTransparentColor = System.Drawing.Color.Magenta
@@ -449,11 +449,11 @@ Me.ToolStripDropDownButton1.TextAlign = System.Drawing.ContentAlignment.BottomCe
 Me.ToolStripDropDownButton1.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
 Me.ToolStripDropDownButton1.Visible = False
 '
-'mnuUserAuditTrial
+'mnuUserAuditTrail
 '
-Me.mnuUserAuditTrial.Name = "mnuUserAuditTrial"
-Me.mnuUserAuditTrial.Size = New System.Drawing.Size(203, 22)
-Me.mnuUserAuditTrial.Text = "User Audit Trial"
+Me.mnuUserAuditTrail.Name = "mnuUserAuditTrail"
+Me.mnuUserAuditTrail.Size = New System.Drawing.Size(203, 22)
+Me.mnuUserAuditTrail.Text = "User Audit Trial"
 '
 'mnuEquipmentAuditTrail
 '
@@ -467,17 +467,17 @@ Me.mnuAlarmAuditTrail.Name = "mnuAlarmAuditTrail"
 Me.mnuAlarmAuditTrail.Size = New System.Drawing.Size(203, 22)
 Me.mnuAlarmAuditTrail.Text = "Alarm Audit Trail"
 '
-'mnuEmailAuditTrial
+'mnuEmailAuditTrail
 '
-Me.mnuEmailAuditTrial.Name = "mnuEmailAuditTrial"
-Me.mnuEmailAuditTrial.Size = New System.Drawing.Size(203, 22)
-Me.mnuEmailAuditTrial.Text = "Email Audit Trial"
+Me.mnuEmailAuditTrail.Name = "mnuEmailAuditTrail"
+Me.mnuEmailAuditTrail.Size = New System.Drawing.Size(203, 22)
+Me.mnuEmailAuditTrail.Text = "Email Audit Trial"
 '
-'mnuSMSAuditTrial
+'mnuSMSAuditTrail
 '
-Me.mnuSMSAuditTrial.Name = "mnuSMSAuditTrial"
-Me.mnuSMSAuditTrial.Size = New System.Drawing.Size(203, 22)
-Me.mnuSMSAuditTrial.Text = "SMS Audit Trial"
+Me.mnuSMSAuditTrail.Name = "mnuSMSAuditTrail"
+Me.mnuSMSAuditTrail.Size = New System.Drawing.Size(203, 22)
+Me.mnuSMSAuditTrail.Text = "SMS Audit Trial"
 '
 'ToolStripDropDownButton3
 '
@@ -605,16 +605,16 @@ End Sub
     Friend WithEvents ToolStripDropDownButton1 As System.Windows.Forms.ToolStripDropDownButton
     Friend WithEvents ToolStripDropDownButton2 As System.Windows.Forms.ToolStripDropDownButton
     Friend WithEvents mnuExit As System.Windows.Forms.ToolStripButton
-    Friend WithEvents mnuUserAuditTrial As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuUserAuditTrail As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuEquipmentAuditTrail As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuSMSAuditTrial As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSMSAuditTrail As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDatalog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuAlarmLog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripDropDownButton3 As System.Windows.Forms.ToolStripDropDownButton
     Friend WithEvents MenuUpgradeDB As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuRestoreDB As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuAlarmAuditTrail As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuEmailAuditTrial As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEmailAuditTrail As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents RevertDatabaseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CopyGroupsAndDepartmentsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 

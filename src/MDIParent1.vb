@@ -16,7 +16,7 @@ Public Class MDIParent1
     Private m_ChildFormNumber As Integer
 
 
-    Private Sub ExitToolsStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         'This manage the Exit of the project
         Me.Close()
     End Sub
@@ -80,9 +80,9 @@ Public Class MDIParent1
         Try
             Dim hSysMenu As Integer = apiGetSystemMenu(Me.Handle.ToInt32, 0)
 
-            ' &HF060 is the Close system command and &H0 selects it by command. Removing it also
-            ' disables the title-bar close button, so the process ends only through the Exit items.
-            apiRemoveMenu(hSysMenu, &HF060, &H0)
+            ' Removing the Close command also disables the title-bar close button, so the process
+            ' ends only through the Exit items.
+            apiRemoveMenu(hSysMenu, SC_CLOSE, MF_BYCOMMAND)
         Catch ex As Exception
         End Try
         ' Only user group 1 keeps the maximize and minimize buttons.
@@ -111,7 +111,7 @@ Public Class MDIParent1
         AlarmLogAnalysis.Show()
     End Sub
 
-    Private Sub mnuUserAuditTrial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUserAuditTrial.Click
+    Private Sub mnuUserAuditTrail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUserAuditTrail.Click
         AuditTrailAnalysis.MdiParent = Me
         ' Each audit menu item sets its own code here: U, E, S, A or EM. It is set before Show so
         ' the form opens on the matching trail.
@@ -135,7 +135,7 @@ Public Class MDIParent1
         AuditTrailAnalysis.Show()
     End Sub
 
-    Private Sub mnuSMSAuditTrial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSMSAuditTrial.Click
+    Private Sub mnuSMSAuditTrail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSMSAuditTrail.Click
         AuditTrailAnalysis.MdiParent = Me
         AuditTrailAnalysis.strType = "S"
         AuditTrailAnalysis.Show()
@@ -147,7 +147,7 @@ Public Class MDIParent1
         AuditTrailAnalysis.Show()
     End Sub
 
-    Private Sub mnuEmailAuditTrial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEmailAuditTrial.Click
+    Private Sub mnuEmailAuditTrail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEmailAuditTrail.Click
         AuditTrailAnalysis.MdiParent = Me
         AuditTrailAnalysis.strType = "EM"
         AuditTrailAnalysis.Show()
@@ -166,7 +166,7 @@ Public Class MDIParent1
     ''' message box.
     ''' </summary>
     Private Sub CopyGroupsAndDepartmentsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyGroupsAndDepartmentsToolStripMenuItem.Click
-        Dim NewBusinessunit As String
+        Dim strActivationKey As String
         Try
             Conn = New SqlConnection(strArchiveConnectionString)
             Conn.Open()
@@ -174,16 +174,16 @@ Public Class MDIParent1
             ' Numeric columns default to 0 when null. The others stay null and turn into empty
             ' text through ToString below.
             MyDataTable = GetDataTableSql("Select isnull(BusinessUnitId,0) as BusinessUnitId,isnull(CompanyId,0) as CompanyId ,isnull(BusinessUnitName,NULL) as BusinessUnitName,isnull(UserId,0) as UserId,isnull(CreationDate,NULL) as CreationDate,isnull(CMDate,NULL) as CMDate,isnull(SoftKey,NULL) as SoftKey,isnull(ltrim(rtrim(ActivationKey)),NULL) as ActivationKey,isnull(ActivationRemainingTime,NULL) as ActivationRemainingTime,isnull(ServiceRestart,0) as ServiceRestart from BusinessUnit", strConnectionString)
-            NewBusinessunit = ""
+            strActivationKey = ""
 
 
             For i As Integer = 0 To MyDataTable.Rows.Count - 1
                 ' A null ActivationKey reads back as an empty string, and the query trims spaces,
                 ' so a null, empty or all-space key is sent as "0".
                 If MyDataTable.Rows(i)("ActivationKey").ToString = "" Then
-                    NewBusinessunit = "0"
+                    strActivationKey = "0"
                 Else
-                    NewBusinessunit = MyDataTable.Rows(i)("ActivationKey").ToString
+                    strActivationKey = MyDataTable.Rows(i)("ActivationKey").ToString
                 End If
 
                 ' The source BusinessUnitId is not passed here. The procedure gets a fixed 0 first
@@ -191,7 +191,7 @@ Public Class MDIParent1
                 strQuery = "EXECUTE BusinessUnit_Manage 0,@BusinessUnitName,@ActivationKey,'0',@ServiceRestart,@CompanyId,@UserId"
                 myCommand = New SqlCommand(strQuery, Conn)
                 myCommand.Parameters.AddWithValue("@BusinessUnitName", MyDataTable.Rows(i)("BusinessUnitName").ToString)
-                myCommand.Parameters.AddWithValue("@ActivationKey", NewBusinessunit)
+                myCommand.Parameters.AddWithValue("@ActivationKey", strActivationKey)
                 myCommand.Parameters.AddWithValue("@ServiceRestart", MyDataTable.Rows(i)("ServiceRestart").ToString)
                 myCommand.Parameters.AddWithValue("@CompanyId", MyDataTable.Rows(i)("CompanyId").ToString)
                 myCommand.Parameters.AddWithValue("@UserId", MyDataTable.Rows(i)("UserId").ToString)

@@ -131,15 +131,15 @@ Public Class DataScreensTests
     ''' workbook takes its columns but the ids, with login names decrypted.
     ''' </summary>
     <Theory>
-    <InlineData("mnuUserAuditTrial", "qsrUserName", "op1", "INSERT INTO UserMasterAuditTrail VALUES (5001, 1002, 'Login', '2026-12-01 08:00:00')",
+    <InlineData("mnuUserAuditTrail", "qsrUserName", "op1", "INSERT INTO UserMasterAuditTrail VALUES (5001, 1002, 'Login', '2026-12-01 08:00:00')",
                 "UserMasterAuditTrailId|LogDateTime|LogEvent¦5001|2026-Dec-01 08:00:00|Login")>
     <InlineData("mnuEquipmentAuditTrail", "qsrEquipmentName", "Incubator", "INSERT INTO EquipmentMasterAuditTrail VALUES (7001, 1001, 'Set Value', '36', '37', 'Calibration', 1002, '2026-12-01 09:00:00')",
                 "EquipmentMasterAuditTrailId|LogDateTime|Parameter|OldValue|ParameterNewValue|Comments|LoginName¦7001|2026-Dec-01 09:00:00|Set Value|36|37|Calibration|op1")>
     <InlineData("mnuAlarmAuditTrail", "qsrEquipmentName", "Incubator", "INSERT INTO EquipmentMasterAlarmAuditTrail (EquipmentMasterId, AlarmLogDateTime, AlarmEvent, AckUserId, AckDatetime, AckComments, ReviewedApprovedStatus) VALUES (1001, '2026-12-01 10:20:00', 'High temperature', 1002, '2026-12-01 10:25:00', 'Door closed', 0)",
                 "EquipmentMasterAlarmAuditTrailId|AlarmLogDateTime|AlarmEvent|UserName|AckDatetime|AckComments|ReviewedApprovedStatus¦1|2026-Dec-01 10:20:00|High temperature|op1|01/12/2026 10:25:00|Door closed|0")>
-    <InlineData("mnuEmailAuditTrial", "qsrEquipmentName", "Incubator", "INSERT INTO EmailLog (EquipmentMasterId, EmailDateTime, EmailFromAddress, EmailToAddress, EmailSubject, EmailMessage, EmailStatus) VALUES (1001, '2026-12-01 11:00:00', 'plant@example.com', 'ops@example.com', 'Alarm', 'High temperature', 1)",
+    <InlineData("mnuEmailAuditTrail", "qsrEquipmentName", "Incubator", "INSERT INTO EmailLog (EquipmentMasterId, EmailDateTime, EmailFromAddress, EmailToAddress, EmailSubject, EmailMessage, EmailStatus) VALUES (1001, '2026-12-01 11:00:00', 'plant@example.com', 'ops@example.com', 'Alarm', 'High temperature', 1)",
                 "EmailLogId|EmailDateTime|EmailFromAddress|EmailToAddress|EmailSubject|EmailMessage|EmailStatus¦1|2026-Dec-01 11:00:00|plant@example.com|ops@example.com|Alarm|High temperature|1")>
-    <InlineData("mnuSMSAuditTrial", "qsrEquipmentName", "Incubator", "INSERT INTO SMSLog (EquipmentMasterId, SMSDateTime, MobileUserName, MobileNo, SMSMessage, SMSStatus) VALUES (1001, '2026-12-01 10:21:00', 'Ops', '5550101', 'High temperature', 1)",
+    <InlineData("mnuSMSAuditTrail", "qsrEquipmentName", "Incubator", "INSERT INTO SMSLog (EquipmentMasterId, SMSDateTime, MobileUserName, MobileNo, SMSMessage, SMSStatus) VALUES (1001, '2026-12-01 10:21:00', 'Ops', '5550101', 'High temperature', 1)",
                 "SMSLogId|SMSDateTime|MobileUserName|MobileNo|SMSMessage|SMSStatus¦1|2026-Dec-01 10:21:00|Ops|5550101|High temperature|1")>
     Public Sub AnAuditTrailExportWritesItsReportToTheWorkbook(ByVal strItem As String, ByVal strList As String, ByVal strChoice As String, ByVal strRow As String, ByVal strExpected As String)
         TestServer.Execute("ICDAS2_1", strRow)
@@ -154,11 +154,11 @@ Public Class DataScreensTests
     ''' Each type's delete names its own archive table and date column.
     ''' </summary>
     <Theory>
-    <InlineData("mnuUserAuditTrial", "qsrUserName", "op1", "UserAuditTrail (UserId, LogEvent, LogDateTime) VALUES (1002, 'Login', @When)", "LogDateTime FROM UserAuditTrail")>
+    <InlineData("mnuUserAuditTrail", "qsrUserName", "op1", "UserAuditTrail (UserId, LogEvent, LogDateTime) VALUES (1002, 'Login', @When)", "LogDateTime FROM UserAuditTrail")>
     <InlineData("mnuEquipmentAuditTrail", "qsrEquipmentName", "Incubator", "EquipmentMasterAuditTrail (EquipmentMasterAuditTrailId, EquipmentMasterId, AuditTrailDate) VALUES (abs(random()), 1001, @When)", "AuditTrailDate FROM EquipmentMasterAuditTrail")>
     <InlineData("mnuAlarmAuditTrail", "qsrEquipmentName", "Incubator", "EquipmentMasterAlarmAuditTrail (EquipmentMasterId, AlarmLogDateTime) VALUES (1001, @When)", "AlarmLogDateTime FROM EquipmentMasterAlarmAuditTrail")>
-    <InlineData("mnuSMSAuditTrial", "qsrEquipmentName", "Incubator", "SMSAuditTrail (EquipmentMasterId, SMSDateTime) VALUES (1001, @When)", "SMSDateTime FROM SMSAuditTrail")>
-    <InlineData("mnuEmailAuditTrial", "qsrEquipmentName", "Incubator", "EmailLog (EquipmentMasterId, EmailDateTime) VALUES (1001, @When)", "EmailDateTime FROM EmailLog")>
+    <InlineData("mnuSMSAuditTrail", "qsrEquipmentName", "Incubator", "SMSAuditTrail (EquipmentMasterId, SMSDateTime) VALUES (1001, @When)", "SMSDateTime FROM SMSAuditTrail")>
+    <InlineData("mnuEmailAuditTrail", "qsrEquipmentName", "Incubator", "EmailLog (EquipmentMasterId, EmailDateTime) VALUES (1001, @When)", "EmailDateTime FROM EmailLog")>
     Public Sub AnAuditTrailDeleteRemovesItsRangeOnly(ByVal strItem As String, ByVal strList As String, ByVal strChoice As String, ByVal strInsert As String, ByVal strSelect As String)
         For Each strWhen As String In {"2026-12-01 08:00:00", "2026-12-02 08:00:00"}
             TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO " & strInsert, New SqlParameter("@When", strWhen))
@@ -178,7 +178,7 @@ Public Class DataScreensTests
         For Each strMobile As String In {"5550101", "4440101"}
             TestServer.Execute("ICDAS2_1_Archive", "INSERT INTO SMSAuditTrail (EquipmentMasterId, SMSDateTime, MobileNo) VALUES (1001, '2026-12-01 08:00:00', @Mobile)", New SqlParameter("@Mobile", strMobile))
         Next
-        Dim frmTrail As Form = Open("mnuSMSAuditTrial", "AuditTrailAnalysis")
+        Dim frmTrail As Form = Open("mnuSMSAuditTrail", "AuditTrailAnalysis")
         Choose(frmTrail, "qsrEquipmentName", "Incubator")
         OnUi(Sub() Control(Of TextBox)(frmTrail, "qsrFilterParameter").Text = "555")
 
@@ -188,7 +188,7 @@ Public Class DataScreensTests
 
     <Fact>
     Public Sub TheAuditTrailsAskForTheirUserOrEquipment()
-        Dim frmTrail As Form = Open("mnuUserAuditTrial", "AuditTrailAnalysis")
+        Dim frmTrail As Form = Open("mnuUserAuditTrail", "AuditTrailAnalysis")
         Assert.Equal({"Please Select Login Name"}, Click(frmTrail, "btnExcel"))
         OnUi(Sub() frmTrail.Dispose())
         Assert.Equal({"Please Select Equipment"}, Click(Open("mnuEquipmentAuditTrail", "AuditTrailAnalysis"), "btnExcel"))
