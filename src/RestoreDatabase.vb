@@ -230,10 +230,10 @@ Public Class RestoreDatabase
                         If (dtGetProcessDetails.Rows(i)("dbname").ToString() = strRestoreDBName) Then
                             strGetProcessDetails = "Exec('Kill " & dtGetProcessDetails.Rows(i)("spid").ToString() & "')"
                             Dim cmdKillProcess As SqlClient.SqlCommand
-                            Dim dtReader As SqlClient.SqlDataReader
+                            Dim drKillProcess As SqlClient.SqlDataReader
                             cmdKillProcess = New SqlClient.SqlCommand(strGetProcessDetails, cnRestoreDB)
-                            dtReader = cmdKillProcess.ExecuteReader()
-                            dtReader.Close()
+                            drKillProcess = cmdKillProcess.ExecuteReader()
+                            drKillProcess.Close()
                         End If
                     Next
 
@@ -245,38 +245,38 @@ Public Class RestoreDatabase
                 ' The database must exist by now, since the click handler creates it when missing.
                 ' Its primary file path is the target of the MOVE clauses below. With no row, Read finds
                 ' nothing and reading "filename" throws.
-                Dim strLogin As String = "select filename from master..sysdatabases where [name]='" & Replace(strRestoreDBName, "'", "''") & "'"
-                Dim cmdLogin As New SqlClient.SqlCommand(strLogin, cnRestoreDB)
-                Dim dtReaderLogin As SqlClient.SqlDataReader = cmdLogin.ExecuteReader
-                dtReaderLogin.Read()
+                Dim strFileQuery As String = "select filename from master..sysdatabases where [name]='" & Replace(strRestoreDBName, "'", "''") & "'"
+                Dim cmdDBFile As New SqlClient.SqlCommand(strFileQuery, cnRestoreDB)
+                Dim drDBFile As SqlClient.SqlDataReader = cmdDBFile.ExecuteReader
+                drDBFile.Read()
 
-                Dim strDBMDFPath As String = dtReaderLogin("filename").ToString()
-                dtReaderLogin.Close()
+                Dim strDBMDFPath As String = drDBFile("filename").ToString()
+                drDBFile.Close()
 
                 ' This reads the logical names and types of the files stored in the backup.
-                strLogin = "RESTORE FILELISTONLY FROM DISK = '" & Replace(txtPath.Text, "'", "''") & "'"
-                Dim dtrLogin As New SqlClient.SqlDataAdapter(strLogin, cnRestoreDB)
-                dtrLogin.SelectCommand.CommandType = CommandType.Text
-                Dim dsLogin As New DataSet
-                dtrLogin.Fill(dsLogin)
+                strFileQuery = "RESTORE FILELISTONLY FROM DISK = '" & Replace(txtPath.Text, "'", "''") & "'"
+                Dim daFileList As New SqlClient.SqlDataAdapter(strFileQuery, cnRestoreDB)
+                daFileList.SelectCommand.CommandType = CommandType.Text
+                Dim dsFileList As New DataSet
+                daFileList.Fill(dsFileList)
 
-                Dim dtLogin As DataTable = dsLogin.Tables(0)
-                Dim strRowCount As Integer = dtLogin.Rows.Count
+                Dim dtFileList As DataTable = dsFileList.Tables(0)
+                Dim intFileCount As Integer = dtFileList.Rows.Count
 
-                If strRowCount > 0 Then
+                If intFileCount > 0 Then
                     Dim blnDataMoved As Boolean = False
-                    For i = 0 To dtLogin.Rows.Count - 1
+                    For i = 0 To dtFileList.Rows.Count - 1
                         ' Every MOVE after the first is preceded by a comma.
                         If strCommand <> "" Then strCommand = strCommand & ","
-                        If UCase(dtLogin.Rows(i)("Type").ToString()) = "D" Then
+                        If UCase(dtFileList.Rows(i)("Type").ToString()) = "D" Then
                             ' The first data file takes the existing database's path, any further
                             ' one that path with its row number, e.g. "C:\Data\Shop_2.ndf".
-                            strCommand = strCommand & " MOVE '" & Replace(dtLogin.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(If(blnDataMoved, strDBMDFPath.Substring(0, strDBMDFPath.Length - 4) & "_" & i & ".ndf", strDBMDFPath), "'", "''") & "'"
+                            strCommand = strCommand & " MOVE '" & Replace(dtFileList.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(If(blnDataMoved, strDBMDFPath.Substring(0, strDBMDFPath.Length - 4) & "_" & i & ".ndf", strDBMDFPath), "'", "''") & "'"
                             blnDataMoved = True
                         Else
                             ' The log path is the data path minus its last four characters plus
                             ' "_log.ldf", e.g. "C:\Data\Shop.mdf" becomes "C:\Data\Shop_log.ldf".
-                            strCommand = strCommand & " MOVE '" & Replace(dtLogin.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(strDBMDFPath.Substring(0, strDBMDFPath.Length - 4), "'", "''") & "_log.ldf'"
+                            strCommand = strCommand & " MOVE '" & Replace(dtFileList.Rows(i)("LogicalName").ToString(), "'", "''") & "' TO '" & Replace(strDBMDFPath.Substring(0, strDBMDFPath.Length - 4), "'", "''") & "_log.ldf'"
 
                         End If
 
