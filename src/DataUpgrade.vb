@@ -89,7 +89,7 @@ Public Class DataUpgrade
 
             ' The name comes straight from the dialog. Any failure to save or open the file is
             ' shown by the Catch below.
-            Dim filename As String = objSaveFileDialog.FileName.ToString()
+            Dim filename As String = objSaveFileDialog.FileName
 
             doc.Save(filename)
 
@@ -163,7 +163,7 @@ Public Class DataUpgrade
             cmdClose.Enabled = True
             btnImport.Enabled = True
             btnImportUser.Enabled = True
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -199,7 +199,7 @@ Public Class DataUpgrade
     ''' Proposes the next prefix: the first three digits of the largest archive UserId, plus 1. For
     ''' example, a maximum of 10042 gives "100", then 101.
     ''' </summary>
-    Private Function ReturnDeptSuffix(ByVal deptId As Integer) As Integer
+    Private Function ReturnDeptPrefix(ByVal deptId As Integer) As Integer
         Dim uid As String = String.Empty
         Dim cuid As Integer = 0
         Dim dt As DataTable
@@ -254,9 +254,9 @@ Public Class DataUpgrade
                 progress = iProgress
                 iProgress = 100 / dtExport.Rows.Count
                 ' Truncates Log.txt, or creates it, so that it lists only the users of this run.
-                Dim strProgress As StreamWriter = IO.File.CreateText(strProgressFileName)
-                strProgress.Flush()
-                strProgress.Close()
+                Dim swProgress As StreamWriter = IO.File.CreateText(strProgressFileName)
+                swProgress.Flush()
+                swProgress.Close()
                 strPrefix = txtDepartmentPrefix.Text
                 ProgressBar1.Maximum = dtExport.Rows.Count - 1
 
@@ -267,10 +267,10 @@ Public Class DataUpgrade
 
                         setLabelTxt("User |" & dtExport.Rows(i)("UserName").ToString)
                         If IO.File.Exists(strProgressFileName) Then
-                            strProgress = IO.File.AppendText(strProgressFileName)
-                            strProgress.WriteLine(vbCrLf & "User |" & dtExport.Rows(i)("UserName").ToString())
-                            strProgress.Flush()
-                            strProgress.Close()
+                            swProgress = IO.File.AppendText(strProgressFileName)
+                            swProgress.WriteLine(vbCrLf & "User |" & dtExport.Rows(i)("UserName").ToString())
+                            swProgress.Flush()
+                            swProgress.Close()
                         End If
 
                         ' AccessibleBranchId is '', UserType is 'D' and UserLockCount starts at 0.
@@ -282,13 +282,13 @@ Public Class DataUpgrade
                         cmdUserInsert.CommandType = CommandType.Text
                         cmdUserInsert.CommandText = Strquery
                         ' Prefix "101" and source UserId 7 give the archive UserId "1017".
-                        cmdUserInsert.Parameters.AddWithValue("@UserId", strPrefix.ToString() & dtExport.Rows(i)("UserId").ToString())
+                        cmdUserInsert.Parameters.AddWithValue("@UserId", strPrefix & dtExport.Rows(i)("UserId").ToString())
                         ' Group ids get "100" in front. For example, GroupId 3 becomes "1003".
                         cmdUserInsert.Parameters.AddWithValue("@UserGroupId", "100" & dtExport.Rows(i)("Groupid").ToString())
                         cmdUserInsert.Parameters.AddWithValue("@BranchId", mList.ItemData.ToString())
                         cmdUserInsert.Parameters.AddWithValue("@UserName", dtExport.Rows(i)("UserName").ToString())
-                        cmdUserInsert.Parameters.AddWithValue("@LoginName", clsCryptography.Encrypt(dtExport.Rows(i)("LoginName")).ToString())
-                        cmdUserInsert.Parameters.AddWithValue("@UserPassword", clsCryptography.Encrypt(dtExport.Rows(i)("UserPassword").ToString).ToString())
+                        cmdUserInsert.Parameters.AddWithValue("@LoginName", clsCryptography.Encrypt(dtExport.Rows(i)("LoginName")))
+                        cmdUserInsert.Parameters.AddWithValue("@UserPassword", clsCryptography.Encrypt(dtExport.Rows(i)("UserPassword").ToString))
                         cmdUserInsert.Parameters.AddWithValue("@PasswordFrequency", dtExport.Rows(i)("PasswordChangeDuration"))
                         ' The UserStatus text is converted to Boolean: "True" or a nonzero number
                         ' gives 1, and "False" or zero gives 0.
@@ -316,7 +316,7 @@ Public Class DataUpgrade
                         ActivityLogEntry("User: " + dtExport.Rows(i)("UserName").ToString() + " Created, ")
                         ' Audit rows are read by the old UserId and stored against the new
                         ' prefixed UserId. Any failure there also undoes every user in this run.
-                        If UserAuditTrailManage(Convert.ToUInt64(txtDepartmentPrefix.Text & dtExport.Rows(i)("UserId").ToString()), dtExport.Rows(i)("UserId"), txtDepartmentPrefix.Text.ToString(), conn) = False Then
+                        If UserAuditTrailManage(Convert.ToUInt64(txtDepartmentPrefix.Text & dtExport.Rows(i)("UserId").ToString()), dtExport.Rows(i)("UserId"), txtDepartmentPrefix.Text, conn) = False Then
 
                             myTrans.Rollback()
                             MsgBox("Error on " & "User: " + dtExport.Rows(i)("UserName").ToString() + " User Audit Trail ")
@@ -370,7 +370,7 @@ Public Class DataUpgrade
 
         Finally
             ' Runs even after the Exit Sub calls above, so the connection is always closed and the
-            ' buttons that Button1_Click disabled come back.
+            ' buttons that btnImportUser_Click disabled come back.
             cmdClose.Enabled = True
             btnImport.Enabled = True
             btnImportUser.Enabled = True
@@ -393,7 +393,7 @@ Public Class DataUpgrade
         Dim myds As New DataSet
         Dim strQ As String = String.Empty
         Dim intreturnId As Integer = 1
-        strQ = "select UserId from UserMaster where userName like '" & uName.ToString.Replace("'", "''") & "%' and BranchId=" & dId.ToString & " and UserId not in (1,2)"
+        strQ = "select UserId from UserMaster where userName like '" & uName.Replace("'", "''") & "%' and BranchId=" & dId.ToString & " and UserId not in (1,2)"
         myds = GetDataSetSql(strQ, strArchiveConnectionString)
         If myds.Tables(0).Rows.Count > 0 Then
             Dim dr As DataRow
@@ -443,9 +443,9 @@ Public Class DataUpgrade
                 iProgress = 100 / dtExport.Rows.Count
                 ' Truncates Log.txt, or creates it, so that it lists only the equipment of this
                 ' run.
-                Dim strProgress As StreamWriter = IO.File.CreateText(strProgressFileName)
-                strProgress.Flush()
-                strProgress.Close()
+                Dim swProgress As StreamWriter = IO.File.CreateText(strProgressFileName)
+                swProgress.Flush()
+                swProgress.Close()
                 Control.CheckForIllegalCrossThreadCalls = False ' Allows access from another thread. 
                 ' Clears the activity log so that the text written to DataLog.txt at the end
                 ' covers only this run.
@@ -466,14 +466,14 @@ Public Class DataUpgrade
 
                         End Try
                         If IO.File.Exists(strProgressFileName) Then
-                            strProgress = IO.File.AppendText(strProgressFileName)
-                            strProgress.WriteLine(vbCrLf & "Equipment |" & dtExport.Rows(i)("EquipmentName").ToString())
-                            strProgress.Flush()
-                            strProgress.Close()
+                            swProgress = IO.File.AppendText(strProgressFileName)
+                            swProgress.WriteLine(vbCrLf & "Equipment |" & dtExport.Rows(i)("EquipmentName").ToString())
+                            swProgress.Flush()
+                            swProgress.Close()
                         End If
 
                         ' Existence is checked by the prefixed id.
-                        If EquipmentExists(Convert.ToInt64(strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString())) = True Then
+                        If EquipmentExists(Convert.ToInt64(strPrefix & dtExport.Rows(i)("EquipmentId").ToString())) = True Then
                             MsgBox("Equipment Already Exist !")
                             myTrans.Rollback()
                             ' Continue For jumps past the Commit at the end of the loop body, so
@@ -504,7 +504,7 @@ Public Class DataUpgrade
                             cmdEquipmentInsert.CommandText = strSQL
                             ' The archive id is the department prefix followed by the source id.
                             ' For example, prefix "101" and EquipmentId 5 give 1015.
-                            cmdEquipmentInsert.Parameters.AddWithValue("@EquipmentMasterId", strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString())
+                            cmdEquipmentInsert.Parameters.AddWithValue("@EquipmentMasterId", strPrefix & dtExport.Rows(i)("EquipmentId").ToString())
                             cmdEquipmentInsert.Parameters.AddWithValue("@BranchId", mList.ItemData.ToString())
                             cmdEquipmentInsert.Parameters.AddWithValue("@EquipmentName", dtExport.Rows(i)("EquipmentName").ToString())
                             cmdEquipmentInsert.Parameters.AddWithValue("@EquipmentIPAddress", dtExport.Rows(i)("EquipmentIPAddress").ToString())
@@ -549,9 +549,9 @@ Public Class DataUpgrade
                             ' The log tables must exist before EquipMasterlogManage inserts into
                             ' EquipmentMasterLog_<id>. A failure to create any of them rolls back
                             ' this equipment and ends the run.
-                            If TableIfExist("EquipmentMasterLog_" & strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
+                            If TableIfExist("EquipmentMasterLog_" & strPrefix & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
 
-                                If CreateTable("EquipmentMasterLog_CreateTable", (strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
+                                If CreateTable("EquipmentMasterLog_CreateTable", (strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
                                     myTrans.Rollback()
                                     MsgBox("Error on EquipmentMasterLog_CreateTable " & strName)
                                     Exit Sub
@@ -562,8 +562,8 @@ Public Class DataUpgrade
                                 ActivityLogEntry("EquipmentMasterLog table already created." & vbCrLf)
                             End If
 
-                            If TableIfExist("EquipmentMasterMovingLog_" & strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
-                                If CreateTable("EquipmentMasterMovingLog_CreateTable", (strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
+                            If TableIfExist("EquipmentMasterMovingLog_" & strPrefix & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
+                                If CreateTable("EquipmentMasterMovingLog_CreateTable", (strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
                                     myTrans.Rollback()
                                     MsgBox("Error on EquipmentMasterMovingLog_CreateTable " & strName)
                                     Exit Sub
@@ -573,8 +573,8 @@ Public Class DataUpgrade
                             Else
                                 ActivityLogEntry("EquipmentMasterMovingLog table already created." & vbCrLf)
                             End If
-                            If TableIfExist("EquipmentMasterHourlyLog_" & strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
-                                If CreateTable("EquipmentMasterHourlyLog_CreateTable", (strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
+                            If TableIfExist("EquipmentMasterHourlyLog_" & strPrefix & dtExport.Rows(i)("EquipmentId").ToString()) = False Then
+                                If CreateTable("EquipmentMasterHourlyLog_CreateTable", (strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), conn) = False Then
 
                                     myTrans.Rollback()
                                     MsgBox("Error on EquipmentMasterHourlyLog_CreateTable " & strName)
@@ -588,22 +588,22 @@ Public Class DataUpgrade
 
                             Dim intreturncode As Integer = 0
                             ActivityLogEntry("Equipment " & dtExport.Rows(i)("EquipmentName").ToString() & " Parameter List created " & vbCrLf)
-                            intreturncode = EquipmentMasterParameters(Convert.ToInt64(strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), _
+                            intreturncode = EquipmentMasterParameters(Convert.ToInt64(strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), _
                                                                       dtExport.Rows(i)("EquipmentCode").ToString().Replace("L1", String.Empty), conn)
                             ActivityLogEntry("Equipment " & dtExport.Rows(i)("EquipmentName").ToString() & " created " & vbCrLf)
                             ' The logged count is the number of source log rows read. HC, DC, PS
                             ' and PHS write fewer archive rows than that.
-                            intreturncode = EquipMasterlogManage(Convert.ToInt64(strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), conn)
+                            intreturncode = EquipMasterlogManage(Convert.ToInt64(strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), conn)
                             ActivityLogEntry("Equipment master log  " & intreturncode.ToString() & " uploaded  " & vbCrLf)
 
-                            intreturncode = EquipmentMasterAuditTrail(Convert.ToInt64(strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), conn)
+                            intreturncode = EquipmentMasterAuditTrail(Convert.ToInt64(strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), conn)
                             ActivityLogEntry("Equipment master audit trail  " & intreturncode.ToString() & " uploaded  " & vbCrLf)
 
-                            intreturncode = AlarmAuditTrialManage(Convert.ToInt64(strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()) _
+                            intreturncode = AlarmAuditTrailManage(Convert.ToInt64(strPrefix & dtExport.Rows(i)("EquipmentId").ToString()) _
                                                                   , dtExport.Rows(i)("EquipmentId"), conn)
                             ActivityLogEntry("Equipment alarm audit trail  " & intreturncode.ToString() & " uploaded " & vbCrLf)
 
-                            intreturncode = SMSLogManage(Convert.ToInt64(strPrefix.ToString() & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), conn)
+                            intreturncode = SMSLogManage(Convert.ToInt64(strPrefix & dtExport.Rows(i)("EquipmentId").ToString()), dtExport.Rows(i)("EquipmentId"), conn)
                             ActivityLogEntry("Equipment SMS Log " & intreturncode.ToString() & " uploaded  " & vbCrLf)
                         End If
 
@@ -752,12 +752,12 @@ Public Class DataUpgrade
     ''' return value is the number of source rows read, not the number of archive rows written.
     ''' </summary>
     Private Function EquipMasterlogManage(ByRef EquipmentMasterId As Int64, ByRef EquipmentId As String, ByVal conn As SqlConnection) As Integer
-        Dim count4 As Integer = 0
+        Dim intThirdRowDiffers As Integer = 0
         Dim countCheck As Integer = 0
-        Dim count As Integer = 0
-        Dim count1 As Integer = 0
-        Dim count2 As Integer = 0
-        Dim count3 As Integer = 0
+        Dim intParam As Integer = 0
+        Dim intSensor As Integer = 0
+        Dim intSecondRowDiffers As Integer = 0
+        Dim intNextRowDiffers As Integer = 0
         Dim objds As New DataSet
         Dim dRowsTotal As Long
         Dim progressCount As Integer
@@ -828,7 +828,7 @@ Public Class DataUpgrade
         ' line.
         Me.ProgressBar2.Value = 0
         Me.ProgressBar2.Maximum = objds.Tables(0).Rows.Count
-        Dim dtEquiIdsCheck As Integer = 0
+        Dim intLastRow As Integer = 0
         ' An equipment with no log rows has nothing to copy, and its audit trail, alarms and SMS
         ' still follow in ImportEquipments.
         If objds.Tables(0).Rows.Count = 0 Then Return 0
@@ -836,16 +836,16 @@ Public Class DataUpgrade
         ' table counts as another reading, so an incomplete last reading is still written, with
         ' "0" in its missing slots.
         If objds.Tables(0).Rows(0)("Equipmentcode").ToString.Replace("L1", String.Empty) = "PS" Then
-            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 1
+            intLastRow = objds.Tables(0).Rows.Count - 1
         ElseIf objds.Tables(0).Rows(0)("Equipmentcode").ToString.Replace("L1", String.Empty) = "PHS" Then
-            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 1
+            intLastRow = objds.Tables(0).Rows.Count - 1
         Else
-            dtEquiIdsCheck = objds.Tables(0).Rows.Count - 1
+            intLastRow = objds.Tables(0).Rows.Count - 1
         End If
-        ' For...Next evaluates dtEquiIdsCheck once, before the first pass. The increments of l
+        ' For...Next evaluates intLastRow once, before the first pass. The increments of l
         ' near the end of the body add to the loop's own step, so one pass can use up to four
         ' source rows.
-        For l As Integer = 0 To dtEquiIdsCheck
+        For l As Integer = 0 To intLastRow
             Dim Strquery As String = String.Empty
             ' Parameter layout: 0 is the id and 1 the time. 2-21 are sensor values, 22-41 lower
             ' limits, 42-61 upper limits, 62-81 sensor types and 82-101 set values. 102 is the
@@ -970,482 +970,465 @@ Public Class DataUpgrade
             ' for sensor types and set values.
             If objds.Tables(0).Rows(l)("Equipmentcode") = "CI" Then
 
-                count = 2
-                count1 = 1
-                count = 2
-                Do While count <= 21
-                    If objds.Tables(0).Rows(l)("NoOfSensors") >= count1 Then
+                intParam = 2
+                intSensor = 1
+                Do While intParam <= 21
+                    If objds.Tables(0).Rows(l)("NoOfSensors") >= intSensor Then
                         ' FormatNumber with one decimal, no leading digit, no parentheses and no
                         ' grouping. For example, 23.456 gives "23.5", 0.5 gives ".5" and 1234.5
                         ' gives "1234.5".
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                     Else
-                        sqlParams(count).Value = "0.0"
+                        sqlParams(intParam).Value = "0.0"
                     End If
-                    count1 = count1 + 1
-                    count += 1
+                    intSensor = intSensor + 1
+                    intParam += 1
                 Loop
 
-                count = 22
-                count1 = 1
-                count = 22
-                Do While count <= 41
-                    If objds.Tables(0).Rows(l)("NoOfSensors") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 22
+                intSensor = 1
+                Do While intParam <= 41
+                    If objds.Tables(0).Rows(l)("NoOfSensors") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                     Else
-                        sqlParams(count).Value = "0.0"
+                        sqlParams(intParam).Value = "0.0"
                     End If
-                    count1 = count1 + 1
-                    count += 1
+                    intSensor = intSensor + 1
+                    intParam += 1
                 Loop
-                count = 42
-                count1 = 1
-                count = 42
-                Do While count <= 61
-                    If objds.Tables(0).Rows(l)("NoOfSensors") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 42
+                intSensor = 1
+                Do While intParam <= 61
+                    If objds.Tables(0).Rows(l)("NoOfSensors") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                     Else
-                        sqlParams(count).Value = "0.0"
+                        sqlParams(intParam).Value = "0.0"
                     End If
-                    count1 = count1 + 1
-                    count += 1
+                    intSensor = intSensor + 1
+                    intParam += 1
                 Loop
 
-                count = 62
-                count1 = 1
-                count = 62
-                Do While count <= 81
-                    If objds.Tables(0).Rows(l)("NoOfSensors") >= count1 Then
+                intParam = 62
+                intSensor = 1
+                Do While intParam <= 81
+                    If objds.Tables(0).Rows(l)("NoOfSensors") >= intSensor Then
 
-                        sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
+                        sqlParams(intParam).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & intSensor.ToString).ToString
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count += 1
+                    intSensor = intSensor + 1
+                    intParam += 1
                 Loop
-                count = 82
-                count1 = 1
-                count = 82
-                Do While count <= 101
-                    If objds.Tables(0).Rows(l)("NoOfSensors") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 82
+                intSensor = 1
+                Do While intParam <= 101
+                    If objds.Tables(0).Rows(l)("NoOfSensors") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count += 1
+                    intSensor = intSensor + 1
+                    intParam += 1
                 Loop
 
             ElseIf objds.Tables(0).Rows(l)("Equipmentcode") = "HC" Or objds.Tables(0).Rows(l)("Equipmentcode") = "DC" Then
-                ' count3 is reset for every HC or DC row. It is set to 1 when row l+1 has a
-                ' different time.
-                count = 2
-                count1 = 1
-                count3 = 0
-                count = 2
-                Do While count <= 21
+                ' intNextRowDiffers is reset for every HC or DC row. It is set to 1 when row l+1
+                ' has a different time.
+                intParam = 2
+                intSensor = 1
+                intNextRowDiffers = 0
+                Do While intParam <= 21
                     ' The number of sensors per row is NoOfSensors / NoOfParameter, using floating
                     ' division. For example, 4 sensors and 2 parameters fill sensors 1 and 2, each
                     ' taking a pair of slots. With 5 and 2 the ratio is 2.5, so still only two
                     ' sensors are filled.
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         ' Pairs row l with row l+1 when both have the same LogDateTime text. Each
                         ' sensor then fills two neighbouring slots: first row l's value, then row
-                        ' l+1's. When the times differ, the second slot gets "0" and count3 = 1,
-                        ' so the advance below does not skip row l+1.
+                        ' l+1's. When the times differ, the second slot gets "0" and
+                        ' intNextRowDiffers = 1, so the advance below does not skip row l+1.
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0"
+                        sqlParams(intParam).Value = "0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 1
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 1
+                    intParam = intParam + 1
                 Loop
 
-                count = 22
-                count1 = 1
-                count = 22
-                Do While count <= 41
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 22
+                intSensor = 1
+                Do While intParam <= 41
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0"
+                        sqlParams(intParam).Value = "0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 1
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 1
+                    intParam = intParam + 1
                 Loop
-                count = 42
-                count1 = 1
-                count = 42
-                Do While count <= 61
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 42
+                intSensor = 1
+                Do While intParam <= 61
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0"
+                        sqlParams(intParam).Value = "0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 1
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 1
+                    intParam = intParam + 1
                 Loop
-                count = 62
-                count1 = 1
-                count = 62
-                Do While count <= 81
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
+                intParam = 62
+                intSensor = 1
+                Do While intParam <= 81
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & intSensor.ToString).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & count1.ToString).ToString
+                            sqlParams(intParam + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & intSensor.ToString).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count = count + 1
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 1
+                    intParam = intParam + 1
                 Loop
-                count = 82
-                count1 = 1
-                count = 82
-                Do While count <= 101
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 82
+                intSensor = 1
+                Do While intParam <= 101
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count = count + 1
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 1
+                    intParam = intParam + 1
                 Loop
             ElseIf objds.Tables(0).Rows(l)("Equipmentcode") = "PS" Then 'for PS
                 ' PS rows are merged in threes. Sensor k of rows l, l+1 and l+2 goes to three
                 ' neighbouring slots. With NoOfSensors 3, sensors 1 and 2 fill SensorValue1 to
-                ' SensorValue6. count2 records a time mismatch at l+2, and count3 one at l+1.
-                count = 2
-                count1 = 1
-                count3 = 0
-                count2 = 0
-                count = 2
-                Do While count <= 21
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
+                ' SensorValue6. intNextRowDiffers and intSecondRowDiffers record a time mismatch
+                ' at l+1 and l+2.
+                intParam = 2
+                intSensor = 1
+                intNextRowDiffers = 0
+                intSecondRowDiffers = 0
+                Do While intParam <= 21
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
                         ' Unlike the CI, HC and DC branches, these PS loops pass TriState.True for
                         ' the leading digit, so 0.5 gives "0.5".
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("SensorValue" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("SensorValue" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0.0"
+                        sqlParams(intParam).Value = "0.0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 2
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 2
+                    intParam = intParam + 1
                 Loop
 
-                count = 22
-                count1 = 1
-                count = 22
+                intParam = 22
+                intSensor = 1
 
-                Do While count <= 41
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                Do While intParam <= 41
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterLowerLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0.0"
+                        sqlParams(intParam).Value = "0.0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 2
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 2
+                    intParam = intParam + 1
                 Loop
-                count = 42
-                count1 = 1
-                count = 42
-                Do While count <= 61
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString).ToString, 1, TriState.True, TriState.False, TriState.False).ToString
+                intParam = 42
+                intSensor = 1
+                Do While intParam <= 61
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & intSensor.ToString).ToString, 1, TriState.True, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterUpperLimit" & count1.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.True, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0.0"
+                        sqlParams(intParam).Value = "0.0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 2
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 2
+                    intParam = intParam + 1
                 Loop
-                count = 62
-                count1 = 1
-                count = 62
-                Do While count <= 81
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
+                intParam = 62
+                intSensor = 1
+                Do While intParam <= 81
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & intSensor.ToString).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & count1.ToString).ToString
+                            sqlParams(intParam + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & intSensor.ToString).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = objds.Tables(0).Rows(l + 2)("ParameterDisplayName" & count1.ToString).ToString
+                            sqlParams(intParam + 2).Value = objds.Tables(0).Rows(l + 2)("ParameterDisplayName" & intSensor.ToString).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count = count + 2
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 2
+                    intParam = intParam + 1
                 Loop
-                count = 82
-                count1 = 1
-                count = 82
-                Do While count <= 101
+                intParam = 82
+                intSensor = 1
+                Do While intParam <= 101
                     ' The set-value slots use NoOfSensors / NoOfParameter to decide how many
                     ' sensors are filled, while the other four groups of this PS branch use
                     ' NoOfSensors - 1.
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count = count + 2
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 2
+                    intParam = intParam + 1
                 Loop
 
             ElseIf objds.Tables(0).Rows(l)("Equipmentcode") = "PHS" Then 'for PHS
                 ' PHS rows are merged in fours, rows l to l+3, so sensor k takes four neighbouring
-                ' slots. count3, count2 and count4 record time mismatches at l+1, l+2 and l+3.
-                count = 2
-                count1 = 1
-                count3 = 0
-                count2 = 0
-                count4 = 0
-                count = 2
-                Do While count <= 21
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                ' slots. intNextRowDiffers, intSecondRowDiffers and intThirdRowDiffers record time
+                ' mismatches at l+1, l+2 and l+3.
+                intParam = 2
+                intSensor = 1
+                intNextRowDiffers = 0
+                intSecondRowDiffers = 0
+                intThirdRowDiffers = 0
+                intParam = 2
+                Do While intParam <= 21
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
 
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                         If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
-                            sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("SensorValue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("SensorValue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 3).Value = "0"
-                            count4 = 1
+                            sqlParams(intParam + 3).Value = "0"
+                            intThirdRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0"
+                        sqlParams(intParam).Value = "0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 3
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 3
+                    intParam = intParam + 1
                 Loop
 
-                count = 22
-                count1 = 1
-                count = 22
-                Do While count <= 41
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 22
+                intSensor = 1
+                Do While intParam <= 41
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                         If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
-                            sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("ParameterLowerLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("ParameterLowerLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 3).Value = "0"
-                            count4 = 1
+                            sqlParams(intParam + 3).Value = "0"
+                            intThirdRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0"
+                        sqlParams(intParam).Value = "0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 3
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 3
+                    intParam = intParam + 1
                 Loop
-                count = 42
-                count1 = 1
-                count = 42
-                Do While count <= 61
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 42
+                intSensor = 1
+                Do While intParam <= 61
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                         If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
-                            sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("ParameterUpperLimit" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("ParameterUpperLimit" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 3).Value = "0"
-                            count4 = 1
+                            sqlParams(intParam + 3).Value = "0"
+                            intThirdRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = "0"
+                        sqlParams(intParam).Value = "0"
                     End If
-                    count1 = count1 + 1
-                    count = count + 3
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 3
+                    intParam = intParam + 1
                 Loop
-                count = 62
-                count1 = 1
-                count = 62
-                Do While count <= 81
-                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= count1 Then
-                        sqlParams(count).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & count1.ToString).ToString
+                intParam = 62
+                intSensor = 1
+                Do While intParam <= 81
+                    If objds.Tables(0).Rows(l)("NoOfSensors") - 1 >= intSensor Then
+                        sqlParams(intParam).Value = objds.Tables(0).Rows(l)("ParameterDisplayName" & intSensor.ToString).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & count1.ToString).ToString
+                            sqlParams(intParam + 1).Value = objds.Tables(0).Rows(l + 1)("ParameterDisplayName" & intSensor.ToString).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = objds.Tables(0).Rows(l + 2)("ParameterDisplayName" & count1.ToString).ToString
+                            sqlParams(intParam + 2).Value = objds.Tables(0).Rows(l + 2)("ParameterDisplayName" & intSensor.ToString).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                         If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
-                            sqlParams(count + 3).Value = objds.Tables(0).Rows(l + 3)("ParameterDisplayName" & count1.ToString).ToString
+                            sqlParams(intParam + 3).Value = objds.Tables(0).Rows(l + 3)("ParameterDisplayName" & intSensor.ToString).ToString
                         Else
-                            sqlParams(count + 3).Value = "0"
-                            count4 = 1
+                            sqlParams(intParam + 3).Value = "0"
+                            intThirdRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count = count + 3
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 3
+                    intParam = intParam + 1
                 Loop
-                count = 82
-                count1 = 1
-                count = 82
-                Do While count <= 101
-                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= count1 Then
-                        sqlParams(count).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                intParam = 82
+                intSensor = 1
+                Do While intParam <= 101
+                    If objds.Tables(0).Rows(l)("NoOfSensors") / objds.Tables(0).Rows(l)("NoOfParameter") >= intSensor Then
+                        sqlParams(intParam).Value = FormatNumber(objds.Tables(0).Rows(l)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         If l + 1 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 1)("LogDateTime").ToString Then
-                            sqlParams(count + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 1).Value = FormatNumber(objds.Tables(0).Rows(l + 1)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 1).Value = "0"
-                            count3 = 1
+                            sqlParams(intParam + 1).Value = "0"
+                            intNextRowDiffers = 1
                         End If
                         If l + 2 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 2)("LogDateTime").ToString Then
-                            sqlParams(count + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 2).Value = FormatNumber(objds.Tables(0).Rows(l + 2)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 2).Value = "0"
-                            count2 = 1
+                            sqlParams(intParam + 2).Value = "0"
+                            intSecondRowDiffers = 1
                         End If
                         If l + 3 < objds.Tables(0).Rows.Count AndAlso objds.Tables(0).Rows(l)("LogDateTime").ToString = objds.Tables(0).Rows(l + 3)("LogDateTime").ToString Then
-                            sqlParams(count + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("Parametersetvalue" & count1.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
+                            sqlParams(intParam + 3).Value = FormatNumber(objds.Tables(0).Rows(l + 3)("Parametersetvalue" & intSensor.ToString), 1, TriState.False, TriState.False, TriState.False).ToString
                         Else
-                            sqlParams(count + 3).Value = "0"
-                            count4 = 1
+                            sqlParams(intParam + 3).Value = "0"
+                            intThirdRowDiffers = 1
                         End If
                     Else
-                        sqlParams(count).Value = String.Empty
+                        sqlParams(intParam).Value = String.Empty
                     End If
-                    count1 = count1 + 1
-                    count = count + 3
-                    count = count + 1
+                    intSensor = intSensor + 1
+                    intParam = intParam + 3
+                    intParam = intParam + 1
                 Loop
             End If
             ' The review status starts at 0. The two output parameters get values only so that the
@@ -1459,7 +1442,7 @@ Public Class DataUpgrade
                     ' The column name is the parameter name without "@". For example,
                     ' "@SensorValue1" writes the column SensorValue1. ReturnInsertQuery reads this
                     ' SourceColumn, so each parameter name must match an archive column.
-                    sqlParams(i).SourceColumn = sqlParams(i).ParameterName.ToString.Substring(1, sqlParams(i).ParameterName.ToString.Length - 1)
+                    sqlParams(i).SourceColumn = sqlParams(i).ParameterName.Substring(1, sqlParams(i).ParameterName.Length - 1)
                 Next
 
                 ' The target table is built from the prefixed id. For example, EquipmentMasterId
@@ -1484,27 +1467,27 @@ Public Class DataUpgrade
             ' combinations not listed advance only by Next.
             Try
                 If (objds.Tables(0).Rows(l)("Equipmentcode") = "HC" Or objds.Tables(0).Rows(l)("Equipmentcode") = "DC") Then
-                    If count3 = 0 Then
+                    If intNextRowDiffers = 0 Then
                         l = l + 1
                     End If
                 ElseIf (objds.Tables(0).Rows(l)("Equipmentcode") = "PS") Then
-                    If count3 = 0 And count2 = 0 Then
+                    If intNextRowDiffers = 0 And intSecondRowDiffers = 0 Then
                         l = l + 2
-                    ElseIf count3 = 0 And count2 = 1 Then
+                    ElseIf intNextRowDiffers = 0 And intSecondRowDiffers = 1 Then
                         l = l + 1
-                    ElseIf count3 = 1 And count2 = 0 Then
+                    ElseIf intNextRowDiffers = 1 And intSecondRowDiffers = 0 Then
                         l = l + 1
                     End If
                 ElseIf (objds.Tables(0).Rows(l)("Equipmentcode") = "PHS") Then
-                    If count3 = 0 And count2 = 0 And count4 = 0 Then
+                    If intNextRowDiffers = 0 And intSecondRowDiffers = 0 And intThirdRowDiffers = 0 Then
                         l = l + 3
-                    ElseIf count3 = 0 And count2 = 0 And count4 = 1 Then
+                    ElseIf intNextRowDiffers = 0 And intSecondRowDiffers = 0 And intThirdRowDiffers = 1 Then
                         l = l + 2
-                    ElseIf count3 = 0 And count2 = 1 And count4 = 0 Then
+                    ElseIf intNextRowDiffers = 0 And intSecondRowDiffers = 1 And intThirdRowDiffers = 0 Then
                         l = l + 2
-                    ElseIf count3 = 0 And count2 = 1 And count4 = 1 Then
+                    ElseIf intNextRowDiffers = 0 And intSecondRowDiffers = 1 And intThirdRowDiffers = 1 Then
                         l = l + 1
-                    ElseIf count3 = 1 And count2 = 0 And count4 = 0 Then
+                    ElseIf intNextRowDiffers = 1 And intSecondRowDiffers = 0 And intThirdRowDiffers = 0 Then
                         l = l + 2
                     End If
                 End If
@@ -1546,10 +1529,10 @@ Public Class DataUpgrade
                 Else
                     strValues += "NULL,"
                 End If
-                strColName += sqlp(u).SourceColumn.ToString & ","
+                strColName += sqlp(u).SourceColumn & ","
             Next
-            strInsertQuery = "Insert into " & TableName.ToString & " (" & strColName.ToString.Substring(0, strColName.ToString.Length - 1) & ")"
-            strInsertQuery += " values (" & strValues.ToString.Substring(0, strValues.ToString.Length - 1) & ")"
+            strInsertQuery = "Insert into " & TableName & " (" & strColName.Substring(0, strColName.Length - 1) & ")"
+            strInsertQuery += " values (" & strValues.Substring(0, strValues.Length - 1) & ")"
         Catch ex As Exception
             ' The message is shown, and the string returned is incomplete or empty, so the
             ' following UpdateTableQuery fails.
@@ -1729,7 +1712,7 @@ Public Class DataUpgrade
     ''' Copies the equipment's alarm log into EquipmentMasterAlarmAuditTrail. AlarmCode becomes
     ''' AlarmEvent. Review, e-mail and SMS status start at 0.
     ''' </summary>
-    Private Function AlarmAuditTrialManage(ByRef EquipmentMasterId As Int64, ByRef EquipmentId As String, ByVal conn As SqlConnection) As Integer
+    Private Function AlarmAuditTrailManage(ByRef EquipmentMasterId As Int64, ByRef EquipmentId As String, ByVal conn As SqlConnection) As Integer
         Dim myds As New DataSet
         Dim strQuery As String = String.Empty
         strQuery = "Select " _
@@ -1787,7 +1770,7 @@ Public Class DataUpgrade
                 Try
                     Dim j As Integer = 0
                     For j = 0 To 9
-                        sqlParams(j).SourceColumn = sqlParams(j).ParameterName.ToString.Substring(1, sqlParams(j).ParameterName.ToString.Length - 1)
+                        sqlParams(j).SourceColumn = sqlParams(j).ParameterName.Substring(1, sqlParams(j).ParameterName.Length - 1)
 
                     Next
                     strTempQuery = ReturnInsertQuery(sqlParams, 9, "EquipmentMasterAlarmAuditTrail")
@@ -1875,7 +1858,7 @@ Public Class DataUpgrade
         Dim dt As DataTable
         Dim strQuery As String = String.Empty
         Dim intReturnId As Int64 = 0
-        strQuery = "SELECT (ISNULL(Max(UserMasterAuditTrailId),0)+1) as MaxId From UserMasterAuditTrail where UserMasterAuditTrailId like '" & StrPrefix.ToString & "%'"
+        strQuery = "SELECT (ISNULL(Max(UserMasterAuditTrailId),0)+1) as MaxId From UserMasterAuditTrail where UserMasterAuditTrailId like '" & StrPrefix & "%'"
 
         dt = GetDataTableSql(strQuery, strArchiveConnectionString)
         If dt.Rows.Count > 0 Then
@@ -1884,8 +1867,6 @@ Public Class DataUpgrade
             Next
             If intReturnId = 1 Then
                 intReturnId = Convert.ToInt64(StrPrefix & intReturnId.ToString)
-            Else
-                intReturnId = Convert.ToInt64(intReturnId.ToString)
             End If
         End If
         Return intReturnId
@@ -1927,7 +1908,7 @@ Public Class DataUpgrade
     ''' Starts the user import. Any prefix other than "100" is refused when the branch already has
     ''' users with that prefix.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImportUser.Click
+    Private Sub btnImportUser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImportUser.Click
         Try
             If CmbDepartment.SelectedIndex <= 0 Then
                 MsgBox("Please Select Department", MsgBoxStyle.Information)
@@ -1982,7 +1963,7 @@ Public Class DataUpgrade
     ''' </summary>
     Private Sub CmbDepartment_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmbDepartment.SelectionChangeCommitted
         If Not CmbDepartment.SelectedIndex = 0 And CmbDepartment.Items.Count > 0 Then
-            txtDepartmentPrefix.Text = ReturnDeptSuffix(CmbDepartment.SelectedItem.itemdata)
+            txtDepartmentPrefix.Text = ReturnDeptPrefix(CmbDepartment.SelectedItem.itemdata)
         End If
     End Sub
 
@@ -2071,15 +2052,15 @@ Public Class DataUpgrade
         Try
             Dim strerrorfilename As String = Application.StartupPath + "\Error.txt"
             If Not IO.File.Exists(strerrorfilename) Then
-                Dim strerror As StreamWriter = IO.File.CreateText(strerrorfilename)
-                strerror.WriteLine(vbCrLf + strMessage)
-                strerror.Flush()
-                strerror.Close()
+                Dim swError As StreamWriter = IO.File.CreateText(strerrorfilename)
+                swError.WriteLine(vbCrLf + strMessage)
+                swError.Flush()
+                swError.Close()
             Else
-                Dim strerror As StreamWriter = IO.File.AppendText(strerrorfilename)
-                strerror.WriteLine(vbCrLf + strMessage)
-                strerror.Flush()
-                strerror.Close()
+                Dim swError As StreamWriter = IO.File.AppendText(strerrorfilename)
+                swError.WriteLine(vbCrLf + strMessage)
+                swError.Flush()
+                swError.Close()
             End If
         Catch ex As Exception
 

@@ -80,8 +80,7 @@ Public Class RevertDatabase
                         Percent = 100
                     End If
 
-                    Dim percInt As Long = Math.Round(Percent)
-                    bgWorker.ReportProgress(percInt)
+                    bgWorker.ReportProgress(Math.Round(Percent))
 
                 End If
             Next
@@ -217,7 +216,7 @@ Public Class RevertDatabase
                     End If
 
                     ' User deletion runs even when the department had no equipment.
-                    If DeleteUserEntry(Convert.ToString(CmbDepartment.Items(CmbDepartment.SelectedIndex).ToString)) Then
+                    If DeleteUserEntry(CmbDepartment.Items(CmbDepartment.SelectedIndex).ToString) Then
 
                         CreateLog("DB Revert Process Done For Department :" & CmbDepartment.Items(CmbDepartment.SelectedIndex).ToString)
                         MsgBox("Revert Process Completed..")
@@ -258,10 +257,10 @@ Public Class RevertDatabase
     Private Function TableIfExist(ByVal TableName As String) As Boolean
 
 
-        Dim straaeSQL As String = "SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[" & TableName & "]') AND type in (N'U')"
-        Dim CheckDatalogin As DataTable = GetDataTableSql(straaeSQL, strArchiveConnectionString)
+        Dim strSQL As String = "SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[" & TableName & "]') AND type in (N'U')"
+        Dim dt As DataTable = GetDataTableSql(strSQL, strArchiveConnectionString)
 
-        If CheckDatalogin.Rows.Count > 0 Then
+        If dt.Rows.Count > 0 Then
             Return True
         Else
             Return False
@@ -285,7 +284,7 @@ Public Class RevertDatabase
     ''' and a department max UserId of 10512, the prefix is 105. With no users, the global max of
     ''' 20345 gives 203 + 1 = 204. Any max of three digits or fewer gives 101.
     ''' </summary>
-    Private Function ReturnDeptSuffix(deptId As Integer) As Integer
+    Private Function ReturnDeptPrefix(deptId As Integer) As Integer
         Dim strSql As String = String.Empty
         Dim branchdt As DataTable
         Dim Userdt As DataTable
@@ -333,12 +332,12 @@ Public Class RevertDatabase
 
     Private Function DeleteUserEntry(ByVal eID As String) As Boolean
         Dim strSQL As String = ""
-        Dim tempId As Integer = 0
+        Dim intDeptPrefix As Integer = 0
         Try
             Conn = New SqlClient.SqlConnection(strArchiveConnectionString)
             Conn.Open()
 
-            tempId = Me.ReturnDeptSuffix(CmbDepartment.SelectedItem.itemdata)
+            intDeptPrefix = Me.ReturnDeptPrefix(CmbDepartment.SelectedItem.itemdata)
 
             ' Audit rows go first because this subquery finds the users through UserMaster. Once
             ' those users are deleted, their audit rows can no longer be matched.
@@ -347,14 +346,14 @@ Public Class RevertDatabase
             myCommand.ExecuteNonQuery()
 
             ' Deletes the department's users whose id begins with the prefix from
-            ' ReturnDeptSuffix. That prefix can come from the whole archive, so the BranchId keeps
+            ' ReturnDeptPrefix. That prefix can come from the whole archive, so the BranchId keeps
             ' other departments' users. Names ending in Administrator are kept.
-            strSQL = "delete  from UserMaster where UserId like '" + tempId.ToString + "%' and BranchId = @BranchId and  userName not like '%Administrator' "
+            strSQL = "delete  from UserMaster where UserId like '" + intDeptPrefix.ToString + "%' and BranchId = @BranchId and  userName not like '%Administrator' "
             myCommand = New SqlClient.SqlCommand(strSQL, Conn)
             myCommand.Parameters.AddWithValue("@BranchId", CmbDepartment.SelectedItem.itemdata)
             myCommand.ExecuteNonQuery()
         Catch ex As Exception
-            MsgBox("Delete User Entry For " & eID.ToString() & " Branch. Error:" & ex.Message)
+            MsgBox("Delete User Entry For " & eID & " Branch. Error:" & ex.Message)
             Return False
         Finally
             Conn.Close()
