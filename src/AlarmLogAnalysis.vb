@@ -71,19 +71,19 @@ Public NotInheritable Class AlarmLogAnalysis
     ''' Writes only the AlarmLogDateTime and AlarmEvent columns, matched without regard to case and
     ''' in the table's column order. Names go in row 1 and data starts at row 2.
     ''' </summary>
-    Private Sub CreateExcelFile(ByVal LMDT As System.Data.DataTable, ByVal FileName As String)
+    Private Sub CreateExcelFile(ByVal dtExport As System.Data.DataTable, ByVal FileName As String)
         lblExporting.Visible = True
         PictureLoading.Visible = True
         PictureLoading.Dock = DockStyle.Fill
         lblExporting.BringToFront()
-        Dim LMColumnCount As Integer = 0
+        Dim iCol As Integer = 0
         ' Starts at 1 so the header lands in row 1. It is raised before each record, so the first
         ' record goes to row 2.
-        Dim LMRowCount As Integer = 1
+        Dim iRow As Integer = 1
 
         Dim TempConnection As New SqlClient.SqlConnection
         TempConnection.ConnectionString = strConnectionString
-        Dim LMEQPList As clsMyList = qsrEquipmentName.Items(qsrEquipmentName.SelectedIndex)
+        Dim mList As clsMyList = qsrEquipmentName.Items(qsrEquipmentName.SelectedIndex)
 
         Me.Cursor = Cursors.WaitCursor
 
@@ -95,41 +95,41 @@ Public NotInheritable Class AlarmLogAnalysis
             book = app.Workbooks.Add
             sheet = CType(book.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
 
-            For Each LMdc As DataColumn In LMDT.Columns
+            For Each datCol As DataColumn In dtExport.Columns
                 lblExporting.Text = "1 % Data Exported"
                 ' Lets the label repaint during the loop, and also lets other form events run
                 ' mid-export.
                 Application.DoEvents()
-                If LMdc.ColumnName.ToLower = "AlarmLogDateTime".ToLower Or LMdc.ColumnName.ToLower = "AlarmEvent".ToLower Then
-                    LMColumnCount = LMColumnCount + 1
-                    app.Cells(LMRowCount, LMColumnCount) = LMdc.ColumnName
+                If datCol.ColumnName.ToLower = "AlarmLogDateTime".ToLower Or datCol.ColumnName.ToLower = "AlarmEvent".ToLower Then
+                    iCol = iCol + 1
+                    app.Cells(iRow, iCol) = datCol.ColumnName
                 End If
 
             Next
 
-            For Each LMDR As DataRow In LMDT.Rows
+            For Each datRow As DataRow In dtExport.Rows
                 ' Percent is taken before the row counter is raised, so the last of N records
                 ' shows N*100/N, which is 100. The picture hides once this passes 98; with 200
                 ' records that happens at the 197th (98.5).
-                lblExporting.Text = CDbl(LMRowCount * 100 / LMDT.Rows.Count).ToString("N0") & " % Data Exported"
-                If CDbl(LMRowCount * 100 / LMDT.Rows.Count) > 98 Then
+                lblExporting.Text = (iRow * 100 / dtExport.Rows.Count).ToString("N0") & " % Data Exported"
+                If (iRow * 100 / dtExport.Rows.Count) > 98 Then
                     PictureLoading.Dock = DockStyle.None
                     PictureLoading.Visible = False
                 End If
-                LMRowCount = LMRowCount + 1
-                LMColumnCount = 0
-                For Each LMDC As DataColumn In LMDT.Columns
+                iRow = iRow + 1
+                iCol = 0
+                For Each datCol As DataColumn In dtExport.Columns
                     Application.DoEvents()
-                    If LMDC.ColumnName.ToLower = "AlarmLogDateTime".ToLower Or LMDC.ColumnName.ToLower = "AlarmEvent".ToLower Then
-                        LMColumnCount = LMColumnCount + 1
-                        If LMDC.ColumnName.ToLower = "AlarmLogDateTime".ToLower Then
+                    If datCol.ColumnName.ToLower = "AlarmLogDateTime".ToLower Or datCol.ColumnName.ToLower = "AlarmEvent".ToLower Then
+                        iCol = iCol + 1
+                        If datCol.ColumnName.ToLower = "AlarmLogDateTime".ToLower Then
                             ' The timestamp is written as text in this format, not as an Excel
                             ' date. The import reads it back by converting this text.
-                            app.Cells(LMRowCount, LMColumnCount) = Convert.ToDateTime(LMDR(LMDC.ColumnName)).ToString("yyyy-MMM-dd HH:mm:ss")
+                            app.Cells(iRow, iCol) = Convert.ToDateTime(datRow(datCol.ColumnName)).ToString("yyyy-MMM-dd HH:mm:ss")
                         Else
-                            app.Cells(LMRowCount, LMColumnCount) = LMDR(LMDC.ColumnName)
+                            app.Cells(iRow, iCol) = datRow(datCol.ColumnName)
                         End If
-                        sheet.Columns(LMColumnCount, Type.Missing).AutoFit()
+                        sheet.Columns(iCol, Type.Missing).AutoFit()
                     End If
 
                 Next
@@ -169,8 +169,8 @@ Public NotInheritable Class AlarmLogAnalysis
             app = Nothing
             book = Nothing
             sheet = Nothing
-            LMColumnCount = Nothing
-            LMRowCount = Nothing
+            iCol = Nothing
+            iRow = Nothing
             Me.Cursor = Cursors.Default
         End Try
     End Sub
@@ -208,7 +208,7 @@ Public NotInheritable Class AlarmLogAnalysis
         ' Data Source value.
         strConnString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source='" & a_sFilepath & "';Extended Properties=Excel 8.0;"
 
-        Dim LMEQPList As clsMyList = qsrEquipmentName.Items(qsrEquipmentName.SelectedIndex)
+        Dim mList As clsMyList = qsrEquipmentName.Items(qsrEquipmentName.SelectedIndex)
         Dim failMessage As String = ""
         Dim Value1 As String = ""
         Dim Value2 As String = ""
@@ -248,8 +248,8 @@ Public NotInheritable Class AlarmLogAnalysis
                     For i As Integer = 0 To dataset.Tables(0).Rows.Count - 1
                         Try
                             ' i starts at 0, so 100 rows show 0 to 99 percent here.
-                            lblExporting.Text = CDbl(i * 100 / dataset.Tables(0).Rows.Count).ToString("N0") & " % Data Imported"
-                            If CDbl(i * 100 / dataset.Tables(0).Rows.Count) > 98 Then
+                            lblExporting.Text = (i * 100 / dataset.Tables(0).Rows.Count).ToString("N0") & " % Data Imported"
+                            If (i * 100 / dataset.Tables(0).Rows.Count) > 98 Then
                                 PictureLoading.Dock = DockStyle.None
                                 PictureLoading.Visible = False
                             End If
@@ -260,7 +260,7 @@ Public NotInheritable Class AlarmLogAnalysis
                                 Try
                                     ' Quotes in the event text are doubled to keep the SQL string
                                     ' literal intact.
-                                    strExec = "Exec DeviceMasterAlarmLog_Manage " & LMEQPList.ItemData & _
+                                    strExec = "Exec DeviceMasterAlarmLog_Manage " & mList.ItemData & _
                                     ",'" & Convert.ToDateTime(dataset.Tables(0).Rows(i).Item("AlarmLogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & _
                                     "','" & dataset.Tables(0).Rows(i).Item("AlarmEvent").ToString.Replace("'", "''") & _
                                     "',3,3,'',0"

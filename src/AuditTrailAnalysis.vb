@@ -193,7 +193,7 @@ Public NotInheritable Class AuditTrailAnalysis
             lblExporting.Text = ""
         End Try
     End Sub
-    Private Sub CreateExcelFile(ByVal LMDT As DataTable, ByVal FileName As String)
+    Private Sub CreateExcelFile(ByVal dtExport As DataTable, ByVal FileName As String)
         lblExporting.Visible = True
         PictureLoading.Visible = True
         PictureLoading.Dock = DockStyle.Fill
@@ -213,7 +213,7 @@ Public NotInheritable Class AuditTrailAnalysis
         Try
             xlBook = excelapp.Workbooks.Add
             xlSheet = xlBook.ActiveSheet
-            For Each dcColumn As DataColumn In LMDT.Columns
+            For Each dcColumn As DataColumn In dtExport.Columns
                 lblExporting.Text = "1 % Data Exported"
                 Application.DoEvents()
                 If strType = "U" Then
@@ -229,17 +229,17 @@ Public NotInheritable Class AuditTrailAnalysis
                     End If
                 End If
             Next
-            For Each dr As DataRow In LMDT.Rows
+            For Each dr As DataRow In dtExport.Rows
 
-                lblExporting.Text = ((iRow * 100) / LMDT.Rows.Count).ToString("N0") & " % Data Exported"
-                If ((iRow * 100) / LMDT.Rows.Count) > 98 Then
+                lblExporting.Text = ((iRow * 100) / dtExport.Rows.Count).ToString("N0") & " % Data Exported"
+                If ((iRow * 100) / dtExport.Rows.Count) > 98 Then
                     PictureLoading.Dock = DockStyle.None
                     PictureLoading.Visible = False
                 End If
 
                 iRow = iRow + 1
                 iCol = 0
-                For Each dc As DataColumn In LMDT.Columns
+                For Each dc As DataColumn In dtExport.Columns
                     Application.DoEvents()
                     If strType = "U" Then
                         If dc.ColumnName.ToLower.Contains("AuditTrailId".ToLower) Or dc.ColumnName.ToLower = "LogDateTime".ToLower Or dc.ColumnName.ToLower = "LogEvent".ToLower Then
@@ -402,8 +402,8 @@ Public NotInheritable Class AuditTrailAnalysis
                 MyCommand = New System.Data.OleDb.OleDbDataAdapter("SELECT * FROM [" & qsrUserName.Text & "$]", MyConnection)
                 MyCommand.Fill(DtSet, "" & qsrUserName.Text & "$")
                 If DtSet.Tables(0).Rows.Count > 0 Then
-                    Dim kprddt As DataTable = DtSet.Tables(0).Copy()
-                    kprddt.Rows.Clear()
+                    Dim dtNotImported As DataTable = DtSet.Tables(0).Copy()
+                    dtNotImported.Rows.Clear()
                     lblExporting.Text = "1 % Data Imported"
                     Application.DoEvents()
                     For k As Integer = 0 To DtSet.Tables(0).Rows.Count - 1
@@ -414,16 +414,16 @@ Public NotInheritable Class AuditTrailAnalysis
                                 PictureLoading.Visible = False
                             End If
                             If DtSet.Tables(0).Rows(k)("UserMasterAuditTrailId").ToString = "" Or DtSet.Tables(0).Rows(k)("LogEvent").ToString = "" Then
-                                kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                             Else
                                 Try
                                     strSQL = "Update UserMasterAuditTrail Set LogDateTime='" & TranslateDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")) & "',LogEvent='" & DtSet.Tables(0).Rows(k)("LogEvent").ToString.Replace("'", "''") & "' Where UserId=" & qsrUserName.SelectedItem.itemData & " and UserMasterAuditTrailId = " & CLng(DtSet.Tables(0).Rows(k)("UserMasterAuditTrailId")).ToString
                                 Catch ex As Exception
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     Continue For
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
@@ -435,7 +435,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             Exit Sub
                         End Try
                     Next
-                    grdGrid.DataSource = kprddt
+                    grdGrid.DataSource = dtNotImported
                     grdGrid.Columns(0).Width = 50
                     grdGrid.Columns(0).HeaderText = "Id"
                     grdGrid.Columns(1).Width = 150
@@ -488,8 +488,8 @@ Public NotInheritable Class AuditTrailAnalysis
                 MyCommand = New System.Data.OleDb.OleDbDataAdapter("SELECT * FROM [" & qsrEquipmentName.Text & "$]", MyConnection)
                 MyCommand.Fill(DtSet, "" & qsrEquipmentName.Text & "$")
                 If DtSet.Tables(0).Rows.Count > 0 Then
-                    Dim kprddt As DataTable = DtSet.Tables(0).Copy()
-                    kprddt.Rows.Clear()
+                    Dim dtNotImported As DataTable = DtSet.Tables(0).Copy()
+                    dtNotImported.Rows.Clear()
                     lblExporting.Text = "1 % Data Imported"
                     Application.DoEvents()
                     For k As Integer = 0 To DtSet.Tables(0).Rows.Count - 1
@@ -501,23 +501,23 @@ Public NotInheritable Class AuditTrailAnalysis
                             End If
                             LoginId = GetUserIdfromLoginName(DtSet.Tables(0).Rows(k)("LoginName"))
                             If DtSet.Tables(0).Rows(k)("EquipmentMasterAuditTrailId").ToString = "" Or DtSet.Tables(0).Rows(k)("LogDateTime").ToString = "" Or LoginId = 0 Then
-                                kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                             Else
                                 Try
                                     If DtSet.Tables(0).Rows(k)("EquipmentMasterAuditTrailId") <> 0 Then
                                         strSQL = "Update EquipmentMasterAuditTrail Set AuditTrailDate='" & TranslateDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")) & "'" & ", Parameter='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("Parameter")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("Parameter") & String.Empty)) & "'" & " ,ParameterOldValue='" & ReplaceStr1(IIf(IsDBNull(DtSet.Tables(0).Rows(k)("OldValue")), String.Empty, DtSet.Tables(0).Rows(k)("OldValue") & String.Empty)) & "'" & ",ParameterNewValue='" & ReplaceStr1(IIf(IsDBNull(DtSet.Tables(0).Rows(k)("ParameterNewValue")), String.Empty, DtSet.Tables(0).Rows(k)("ParameterNewValue"))) & "'" & " ,Comments='" & ReplaceStr1(IIf(IsDBNull(DtSet.Tables(0).Rows(k)("Comments")), String.Empty, DtSet.Tables(0).Rows(k)("Comments") & String.Empty)) & "'" & ", UserId = " & LoginId.ToString & " Where EquipmentMasterAuditTrailId = " & CLng(DtSet.Tables(0).Rows(k)("EquipmentMasterAuditTrailId")).ToString
                                     Else
-                                        Dim Temp As Long = 0
-                                        Temp = GetMaxIdOfGivenTable("EquipmentMasterAuditTrail", "EquipmentMasterAuditTrailId", "") + 1
+                                        Dim lngNewId As Long = 0
+                                        lngNewId = GetMaxIdOfGivenTable("EquipmentMasterAuditTrail", "EquipmentMasterAuditTrailId", "") + 1
                                         strSQL = " insert into EquipmentMasterAuditTrail(EquipmentMasterAuditTrailId,EquipmentMasterId,AuditTrailDate,Parameter,ParameterOldValue,ParameterNewValue,Comments,UserId) " & _
-                                                 " values (" & Temp & "," & qsrEquipmentName.SelectedItem.ItemData & ",'" & (TranslateDateTime(DtSet.Tables(0).Rows(k)("LogDateTime"))) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("Parameter") & String.Empty) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("OldValue") & String.Empty) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("ParameterNewValue") & String.Empty) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("Comments") & String.Empty) & "'," & LoginId.ToString & ")"
+                                                 " values (" & lngNewId & "," & qsrEquipmentName.SelectedItem.ItemData & ",'" & (TranslateDateTime(DtSet.Tables(0).Rows(k)("LogDateTime"))) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("Parameter") & String.Empty) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("OldValue") & String.Empty) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("ParameterNewValue") & String.Empty) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("Comments") & String.Empty) & "'," & LoginId.ToString & ")"
                                     End If
                                 Catch ex As Exception
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     Continue For
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("LogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
@@ -529,7 +529,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             Exit Sub
                         End Try
                     Next
-                    grdGrid.DataSource = kprddt
+                    grdGrid.DataSource = dtNotImported
                     grdGrid.Columns(0).Width = 50
                     grdGrid.Columns(0).HeaderText = "Id"
                     grdGrid.Columns(1).Width = 150
@@ -584,8 +584,8 @@ Public NotInheritable Class AuditTrailAnalysis
                 MyCommand = New System.Data.OleDb.OleDbDataAdapter("SELECT * FROM [" & qsrEquipmentName.Text & "$]", MyConnection)
                 MyCommand.Fill(DtSet, "" & qsrEquipmentName.Text & "$")
                 If DtSet.Tables(0).Rows.Count > 0 Then
-                    Dim kprddt As DataTable = DtSet.Tables(0).Copy()
-                    kprddt.Rows.Clear()
+                    Dim dtNotImported As DataTable = DtSet.Tables(0).Copy()
+                    dtNotImported.Rows.Clear()
                     lblExporting.Text = "1 % Data Imported"
                     Application.DoEvents()
                     For k As Integer = 0 To DtSet.Tables(0).Rows.Count - 1
@@ -606,23 +606,23 @@ Public NotInheritable Class AuditTrailAnalysis
                                 AckUserId = 0
                             End If
                             If DtSet.Tables(0).Rows(k)("EquipmentMasterAlarmAuditTrailId").ToString = "" Or DtSet.Tables(0).Rows(k)("AlarmLogDateTime").ToString = "" Then
-                                kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                             Else
                                 Try
                                     If DtSet.Tables(0).Rows(k)("EquipmentMasterAlarmAuditTrailId") <> 0 Then
                                         strSQL = "Update EquipmentMasterAlarmAuditTrail Set AlarmLogDateTime='" & TranslateDateTime(DtSet.Tables(0).Rows(k)("AlarmLogDateTime")) & "'" & ", AlarmEvent='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AlarmEvent")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("AlarmEvent") & String.Empty)) & "'" & " ,AckUserId=" & IIf(AckUserId = 0, "NULL", AckUserId.ToString) & "" & " ,AckDatetime=" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AckDatetime")), "NULL", "'" & TranslateDateTime(DtSet.Tables(0).Rows(k)("AckDatetime")) & "'") & ", AckComments='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AckComments")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("AckComments") & String.Empty)) & "'" & ", ReviewedApprovedStatus='" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("ReviewedApprovedStatus")), 0, ReplaceStr1(DtSet.Tables(0).Rows(k)("ReviewedApprovedStatus"))) & "'" & " Where EquipmentMasterAlarmAuditTrailId = " & CLng(DtSet.Tables(0).Rows(k)("EquipmentMasterAlarmAuditTrailId")).ToString
                                     Else
-                                        Dim Temp As Long = 0
-                                        Temp = GetMaxIdOfGivenTable("EquipmentMasterAlarmAuditTrail", "EquipmentMasterAlarmAuditTrailId", "") + 1
+                                        Dim lngNewId As Long = 0
+                                        lngNewId = GetMaxIdOfGivenTable("EquipmentMasterAlarmAuditTrail", "EquipmentMasterAlarmAuditTrailId", "") + 1
                                         strSQL = " insert into EquipmentMasterAlarmAuditTrail(EquipmentMasterAlarmAuditTrailId,EquipmentMasterId,AlarmLogDateTime,AlarmEvent,AckUserId,AckDatetime,AckComments,ReviewedApprovedStatus) " & _
-                                               " values (" & Temp & "," & qsrEquipmentName.SelectedItem.ItemData & ",'" & TranslateDateTime(DtSet.Tables(0).Rows(k)("AlarmLogDateTime")) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("AlarmEvent") & String.Empty) & "'," & IIf(AckUserId = 0, "NULL", AckUserId.ToString) & "" & "," & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AckDatetime")), "NULL", "'" & TranslateDateTime(DtSet.Tables(0).Rows(k)("AckDatetime")) & "'") & ",'" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AckComments")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("AckComments") & String.Empty)) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("ReviewedApprovedStatus")), 0, ReplaceStr1(DtSet.Tables(0).Rows(k)("ReviewedApprovedStatus"))) & "')"
+                                               " values (" & lngNewId & "," & qsrEquipmentName.SelectedItem.ItemData & ",'" & TranslateDateTime(DtSet.Tables(0).Rows(k)("AlarmLogDateTime")) & "','" & ReplaceStr1(DtSet.Tables(0).Rows(k)("AlarmEvent") & String.Empty) & "'," & IIf(AckUserId = 0, "NULL", AckUserId.ToString) & "" & "," & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AckDatetime")), "NULL", "'" & TranslateDateTime(DtSet.Tables(0).Rows(k)("AckDatetime")) & "'") & ",'" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("AckComments")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("AckComments") & String.Empty)) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("ReviewedApprovedStatus")), 0, ReplaceStr1(DtSet.Tables(0).Rows(k)("ReviewedApprovedStatus"))) & "')"
                                     End If
                                 Catch ex As Exception
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     Continue For
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("AlarmLogDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
@@ -634,7 +634,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             Exit Sub
                         End Try
                     Next
-                    grdGrid.DataSource = kprddt
+                    grdGrid.DataSource = dtNotImported
                     grdGrid.Columns(0).Width = 50
                     grdGrid.Columns(0).HeaderText = "Id"
                     grdGrid.Columns(1).Width = 150
@@ -690,8 +690,8 @@ Public NotInheritable Class AuditTrailAnalysis
                 MyCommand = New System.Data.OleDb.OleDbDataAdapter("SELECT * FROM [" & qsrEquipmentName.Text & "$]", MyConnection)
                 MyCommand.Fill(DtSet, "" & qsrEquipmentName.Text & "$")
                 If DtSet.Tables(0).Rows.Count > 0 Then
-                    Dim kprddt As DataTable = DtSet.Tables(0).Copy()
-                    kprddt.Rows.Clear()
+                    Dim dtNotImported As DataTable = DtSet.Tables(0).Copy()
+                    dtNotImported.Rows.Clear()
                     lblExporting.Text = "1 % Data Imported"
                     Application.DoEvents()
                     For k As Integer = 0 To DtSet.Tables(0).Rows.Count - 1
@@ -703,7 +703,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             End If
 
                             If DtSet.Tables(0).Rows(k)("SMSLogId").ToString = "" Or DtSet.Tables(0).Rows(k)("SMSDateTime").ToString = "" Then
-                                kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                             Else
                                 Try
                                     If UCase(DtSet.Tables(0).Rows(k)("SMSStatus")) = "PENDING" Then
@@ -722,11 +722,11 @@ Public NotInheritable Class AuditTrailAnalysis
                                               " values (" & qsrEquipmentName.SelectedItem.ItemData & ",'" & (TranslateDateTime(DtSet.Tables(0).Rows(k)("SMSDateTime"))) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("MobileUserName")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("MobileUserName"))) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("MobileNo")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("MobileNo"))) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("SMSMessage")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("SMSMessage"))) & "','" & flag & "')"
                                     End If
                                 Catch ex As Exception
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     Continue For
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("SMSDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
@@ -738,7 +738,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             Exit Sub
                         End Try
                     Next
-                    grdGrid.DataSource = kprddt
+                    grdGrid.DataSource = dtNotImported
                     grdGrid.Columns(0).Width = 50
                     grdGrid.Columns(0).HeaderText = "Id"
                     grdGrid.Columns(1).Width = 150
@@ -793,8 +793,8 @@ Public NotInheritable Class AuditTrailAnalysis
                 MyCommand = New System.Data.OleDb.OleDbDataAdapter("SELECT * FROM [" & qsrEquipmentName.Text & "$]", MyConnection)
                 MyCommand.Fill(DtSet, "" & qsrEquipmentName.Text & "$")
                 If DtSet.Tables(0).Rows.Count > 0 Then
-                    Dim kprddt As DataTable = DtSet.Tables(0).Copy()
-                    kprddt.Rows.Clear()
+                    Dim dtNotImported As DataTable = DtSet.Tables(0).Copy()
+                    dtNotImported.Rows.Clear()
                     lblExporting.Text = "1 % Data Imported"
                     Application.DoEvents()
                     For k As Integer = 0 To DtSet.Tables(0).Rows.Count - 1
@@ -806,7 +806,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             End If
 
                             If DtSet.Tables(0).Rows(k)("EmailLogId").ToString = "" Or DtSet.Tables(0).Rows(k)("EmailDateTime").ToString = "" Then
-                                kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                             Else
                                 Try
                                     If UCase(DtSet.Tables(0).Rows(k)("EmailStatus")) = "PENDING" Then
@@ -826,11 +826,11 @@ Public NotInheritable Class AuditTrailAnalysis
                                               " values (" & qsrEquipmentName.SelectedItem.ItemData & ",'" & (TranslateDateTime(DtSet.Tables(0).Rows(k)("EmailDateTime"))) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("EmailFromAddress")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("EmailFromAddress") & String.Empty)) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("EmailToAddress")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("EmailToAddress") & String.Empty)) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("EmailMessage")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("EmailMessage") & String.Empty)) & "','" & IIf(IsDBNull(DtSet.Tables(0).Rows(k)("EmailSubject")), String.Empty, ReplaceStr1(DtSet.Tables(0).Rows(k)("EmailSubject") & String.Empty)) & "','" & flag & "')"
                                     End If
                                 Catch ex As Exception
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     Continue For
                                 End Try
                                 If UpdateTableQuery(strSQL) = False Then
-                                    kprddt.ImportRow(DtSet.Tables(0).Rows(k))
+                                    dtNotImported.ImportRow(DtSet.Tables(0).Rows(k))
                                     If MsgBox("ERROR IMPORTING DATA FOR RECORD " & Convert.ToDateTime(DtSet.Tables(0).Rows(k)("EmailDateTime")).ToString("yyyy-MMM-dd HH:mm:ss") & " YOU WANT TO CONTINUE", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                                         Exit For
                                     End If
@@ -842,7 +842,7 @@ Public NotInheritable Class AuditTrailAnalysis
                             Exit Sub
                         End Try
                     Next
-                    grdGrid.DataSource = kprddt
+                    grdGrid.DataSource = dtNotImported
                     grdGrid.Columns(0).Width = 50
                     grdGrid.Columns(0).HeaderText = "Id"
                     grdGrid.Columns(1).Width = 150

@@ -221,7 +221,7 @@ Public NotInheritable Class DataLogAnalysis
 
     End Sub
 
-    Private Sub CreateExcelFile(ByVal LMDT As DataTable, ByVal FileName As String)
+    Private Sub CreateExcelFile(ByVal dtExport As DataTable, ByVal FileName As String)
 
         lblExporting.Visible = True
         PictureLoading.Visible = True
@@ -242,7 +242,7 @@ Public NotInheritable Class DataLogAnalysis
         Try
             workBook = app.Workbooks.Add
             workSheet = workBook.ActiveSheet
-            For Each datCol As DataColumn In LMDT.Columns
+            For Each datCol As DataColumn In dtExport.Columns
                 lblExporting.Text = "1 % Data Exported"
                 ' DoEvents lets the progress label repaint during the long COM loop.
                 Windows.Forms.Application.DoEvents()
@@ -284,12 +284,12 @@ Public NotInheritable Class DataLogAnalysis
                     End If
                 End If
             Next
-            For Each datRow As DataRow In LMDT.Rows
+            For Each datRow As DataRow In dtExport.Rows
                 ' iRow here equals the number of the data row about to be written. Example: with
                 ' 200 rows the picture hides from row 197, since 197*100/200 = 98.5.
-                lblExporting.Text = ((iRow * 100) / LMDT.Rows.Count).ToString("N0") & " % Data Exported"
+                lblExporting.Text = ((iRow * 100) / dtExport.Rows.Count).ToString("N0") & " % Data Exported"
 
-                If ((iRow * 100) / LMDT.Rows.Count) > 98 Then
+                If ((iRow * 100) / dtExport.Rows.Count) > 98 Then
 
                     PictureLoading.Dock = DockStyle.None
                     PictureLoading.Visible = False
@@ -297,7 +297,7 @@ Public NotInheritable Class DataLogAnalysis
                 iRow = iRow + 1
                 iCol = 0
 
-                For Each datCol As DataColumn In LMDT.Columns
+                For Each datCol As DataColumn In dtExport.Columns
                     Windows.Forms.Application.DoEvents()
                     If datCol.ColumnName.ToLower <> "EquipmentMasterId".ToLower Then
                         iCol = iCol + 1
@@ -357,7 +357,7 @@ Public NotInheritable Class DataLogAnalysis
                                                         ' bolded when it lies outside Lower..Upper and both
                                                         ' limits are non-zero. Changing the column order in
                                                         ' the query breaks these offsets.
-                                                        If Val(workSheet.Cells(iRow, iCol - 5).value) <> Val(0) And Val(workSheet.Cells(iRow, iCol - 2).value) <> Val(0) Then
+                                                        If Val(workSheet.Cells(iRow, iCol - 5).value) <> 0 And Val(workSheet.Cells(iRow, iCol - 2).value) <> 0 Then
                                                             If Val(workSheet.Cells(iRow, iCol - 5).value) > Val(workSheet.Cells(iRow, iCol - 3).value) Or Val(workSheet.Cells(iRow, iCol - 2).value) < Val(workSheet.Cells(iRow, iCol - 3).value) Then
                                                                 workSheet.Cells(iRow, iCol - 3).Font.Bold = True
                                                             End If
@@ -367,7 +367,7 @@ Public NotInheritable Class DataLogAnalysis
                                                         ' (Lower, Set, Value, Upper, Type). Here iCol-4 is
                                                         ' Lower, iCol-2 is Value and iCol-1 is Upper. A zero
                                                         ' limit on either side turns the check off.
-                                                        If Val(workSheet.Cells(iRow, iCol - 4).value) <> Val(0) And Val(workSheet.Cells(iRow, iCol - 1).value) <> Val(0) Then
+                                                        If Val(workSheet.Cells(iRow, iCol - 4).value) <> 0 And Val(workSheet.Cells(iRow, iCol - 1).value) <> 0 Then
                                                             If Val(workSheet.Cells(iRow, iCol - 4).value) > Val(workSheet.Cells(iRow, iCol - 2).value) Or Val(workSheet.Cells(iRow, iCol - 1).value) < Val(workSheet.Cells(iRow, iCol - 2).value) Then
                                                                 workSheet.Cells(iRow, iCol - 2).Font.Bold = True
                                                             End If
@@ -378,7 +378,7 @@ Public NotInheritable Class DataLogAnalysis
                                                         ' iCol-6 is LowerLower and iCol-1 is UpperUpper.
                                                         ' Example: LowerLower 2, UpperUpper 8 and Value 9
                                                         ' give an underline.
-                                                        If Val(workSheet.Cells(iRow, iCol - 6).value) <> Val(0) And Convert.ToDouble(workSheet.Cells(iRow, iCol - 1).value) <> Convert.ToDouble(0) Then
+                                                        If Val(workSheet.Cells(iRow, iCol - 6).value) <> 0 And Convert.ToDouble(workSheet.Cells(iRow, iCol - 1).value) <> 0 Then
                                                             If Val(workSheet.Cells(iRow, iCol - 6).value) > Val(workSheet.Cells(iRow, iCol - 3).value) Or Val(workSheet.Cells(iRow, iCol - 1).value) < Val(workSheet.Cells(iRow, iCol - 3).value) Then
                                                                 workSheet.Cells(iRow, iCol - 3).Font.Underline = True
                                                             End If
