@@ -144,13 +144,13 @@ Public Class RestoreDatabase
 
             Dim sqlCmd As SqlClient.SqlCommand
             Dim dbReader As SqlClient.SqlDataReader
-            Dim str As String
+            Dim strSQL As String
 
             '   Create the database on the instance of SQL Server. 
             sqlConnect.Open()
             ' Closing brackets are doubled to keep the name inside the bracketed identifier.
-            str = "CREATE DATABASE [" & Replace(strRestoreDBName, "]", "]]") & "]"
-            sqlCmd = New SqlClient.SqlCommand(str, sqlConnect)
+            strSQL = "CREATE DATABASE [" & Replace(strRestoreDBName, "]", "]]") & "]"
+            sqlCmd = New SqlClient.SqlCommand(strSQL, sqlConnect)
             dbReader = sqlCmd.ExecuteReader()
             dbReader.Close()
             sqlConnect.Close()
@@ -173,12 +173,12 @@ Public Class RestoreDatabase
             Dim sqlConnect As New SqlClient.SqlConnection(strMasterConnectionString)
             Dim sqlCmd As SqlClient.SqlCommand
             Dim dbReader As SqlClient.SqlDataReader
-            Dim str As String
+            Dim strSQL As String
 
             '   Drop the database on the instance of SQL Server. 
             sqlConnect.Open()
-            str = "DROP DATABASE [" & Replace(strRestoreDBName, "]", "]]") & "]"
-            sqlCmd = New SqlClient.SqlCommand(str, sqlConnect)
+            strSQL = "DROP DATABASE [" & Replace(strRestoreDBName, "]", "]]") & "]"
+            sqlCmd = New SqlClient.SqlCommand(strSQL, sqlConnect)
             dbReader = sqlCmd.ExecuteReader()
             dbReader.Close()
             sqlConnect.Close()

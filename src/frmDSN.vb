@@ -37,10 +37,10 @@ Public Class frmDSN
         ' Any failure, such as the service not being installed or a lack of rights, drops to the
         ' Catch and skips the rest of this block. The form still loads.
         Try
-            Dim str As String = "SQLBrowser"
-            objController = New ServiceController(str)
+            Dim strServiceName As String = "SQLBrowser"
+            objController = New ServiceController(strServiceName)
 
-            strObjPath = "Win32_Service.Name='" & str & "'"
+            strObjPath = "Win32_Service.Name='" & strServiceName & "'"
             objPath = New ManagementPath(strObjPath)
             objP = New ManagementObject(objPath)
             objParams = New Object(0) {}
@@ -57,7 +57,7 @@ Public Class frmDSN
             End If
             ' Loop while the service is starting.
             servStatus = True
-            objController1 = New ServiceController(str)
+            objController1 = New ServiceController(strServiceName)
             Do While servStatus
                 objController1.Refresh()
                 If objController1.Status <> ServiceControllerStatus.StartPending Then
@@ -71,10 +71,10 @@ Public Class frmDSN
         Try
             ' MSSQL$ followed by the instance name is the service name of a named SQL Server
             ' instance, here ITHERM.
-            Dim str As String = "MSSQL$ITHERM"
-            objController = New ServiceController(str)
+            Dim strServiceName As String = "MSSQL$ITHERM"
+            objController = New ServiceController(strServiceName)
 
-            strObjPath = "Win32_Service.Name='" & str & "'"
+            strObjPath = "Win32_Service.Name='" & strServiceName & "'"
             objPath = New ManagementPath(strObjPath)
             objP = New ManagementObject(objPath)
             objParams = New Object(0) {}
@@ -92,7 +92,7 @@ Public Class frmDSN
             ' Waits five seconds before polling. The loop below has no timeout and only ends once
             ' the status leaves StartPending.
             System.Threading.Thread.Sleep(5000)
-            objController1 = New ServiceController(str)
+            objController1 = New ServiceController(strServiceName)
             Do While servStatus
                 objController1.Refresh()
                 If objController1.Status <> ServiceControllerStatus.StartPending Then
