@@ -1,11 +1,11 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Public NotInheritable Class AuditTrailAnalysis
-    '--Vairable for connection setup---------------------------------------------------------------------
-    Dim SQLCmd As New SqlCommand() 'SQL Command for Connectionection
-    Dim SQLDr As SqlDataReader 'SQL Dat Reader
-    Dim SQLGridDr As SqlDataReader 'SQL Dat Reader
-    Dim SQLGridCmd As New SqlCommand() 'SQL Command for Connectionection
+    '--Variables for connection setup---------------------------------------------------------------------
+    Dim SQLCmd As New SqlCommand() 'SQL Command for Connection
+    Dim SQLDr As SqlDataReader 'SQL Data Reader
+    Dim SQLGridDr As SqlDataReader 'SQL Data Reader
+    Dim SQLGridCmd As New SqlCommand() 'SQL Command for Connection
     Dim clsOpenconnection As New clsConnection
     Dim strQuery As String
     Dim Conn As SqlConnection 'Set connection as SQL Connection
