@@ -45,8 +45,6 @@ Public Class DataUpgrade
 
 
 
-            ' The lines drawn come from txtActivityLog, which the reader reads too.
-            Dim objstreamTextFile As System.IO.TextReader = New System.IO.StringReader(txtActivityLog.Text) 'Declare a Text Reader
             Dim nCurPos As Integer = 0
             Dim nCurLine As Integer = 1
 
@@ -93,8 +91,6 @@ Public Class DataUpgrade
 
             doc.Save(filename)
 
-            objstreamTextFile.Close()
-            objstreamTextFile = Nothing
             ' Opens the saved PDF with the application registered for .pdf files.
             System.Diagnostics.Process.Start(filename)
 
