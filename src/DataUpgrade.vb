@@ -723,16 +723,11 @@ Public Class DataUpgrade
     Protected Sub CreateLog(ByVal strMesaage As String)
         Try
             Dim strLogFileName As String = Application.StartupPath & "\DataLog.txt"
-            Dim fileExists As Boolean = IO.File.Exists(strLogFileName)
 
 
             Using sw As New IO.StreamWriter(strLogFileName, True)
 
-                If fileExists = False Then
-                    sw.WriteLine(vbCrLf & "Log maintained at-- " + Date.Now.ToString() + vbCrLf + strMesaage)
-                Else
-                    sw.WriteLine(vbCrLf + "Log maintained at-- " + Date.Now.ToString() + vbCrLf + strMesaage)
-                End If
+                sw.WriteLine(vbCrLf + "Log maintained at-- " + Date.Now.ToString() + vbCrLf + strMesaage)
 
 
             End Using
@@ -831,13 +826,7 @@ Public Class DataUpgrade
         ' Every code runs to the last row: a row that a reading would take past the end of the
         ' table counts as another reading, so an incomplete last reading is still written, with
         ' "0" in its missing slots.
-        If objds.Tables(0).Rows(0)("Equipmentcode").ToString.Replace("L1", String.Empty) = "PS" Then
-            intLastRow = objds.Tables(0).Rows.Count - 1
-        ElseIf objds.Tables(0).Rows(0)("Equipmentcode").ToString.Replace("L1", String.Empty) = "PHS" Then
-            intLastRow = objds.Tables(0).Rows.Count - 1
-        Else
-            intLastRow = objds.Tables(0).Rows.Count - 1
-        End If
+        intLastRow = objds.Tables(0).Rows.Count - 1
         ' For...Next evaluates intLastRow once, before the first pass. The increments of l
         ' near the end of the body add to the loop's own step, so one pass can use up to four
         ' source rows.

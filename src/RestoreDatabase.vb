@@ -46,18 +46,12 @@ Public Class RestoreDatabase
     Protected Sub CreateLog(ByVal strMesaage As String)
         Try
             Dim strFileName As String
-            Dim fileExists As Boolean
             ' Entries are appended to DataLog.txt in the startup folder. Write errors are ignored.
             strFileName = Application.StartupPath + "\DataLog.txt"
-            fileExists = System.IO.File.Exists(strFileName)
 
             'Open File
             Using objSW As New IO.StreamWriter(strFileName, True)
-                If fileExists = False Then
-                    objSW.WriteLine(vbNewLine + "Log maintained at-- " + Date.Now.ToString + vbNewLine + strMesaage)
-                Else
-                    objSW.WriteLine(vbNewLine + "Log maintained at-- " + Date.Now.ToString + vbNewLine + strMesaage)
-                End If
+                objSW.WriteLine(vbNewLine + "Log maintained at-- " + Date.Now.ToString + vbNewLine + strMesaage)
             End Using
 
         Catch ex As Exception
